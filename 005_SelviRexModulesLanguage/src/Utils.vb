@@ -84,7 +84,7 @@ Public Class Utils
 
     Public Shared Function IsVisibleOnAnyScreen(Location As Point) As Boolean
         Try
-            Dim Area As New Rectangle(Location, New Size(0, 0))
+            Dim Area As New Rectangle(Location, New Size(1, 1))
 
             For Each Screen As Screen In Screen.AllScreens
                 If (Screen.WorkingArea.IntersectsWith(Area)) Then
