@@ -132,13 +132,6 @@ Public Class Form1
 
                     AttNum += 1
 
-                    ' Only attachments with an accepted extension are counted, so the first
-                    ' accepted one is skipped even if other attachments come before it. Rejected
-                    ' ones never advance the count.
-                    If AttNum = 1 Then
-                        Continue For
-                    End If
-
                     Dim strWorking As String = String.Format("  Working on Attachment [{0}]", oAttachment.GetFileName())
 
                     Logger.Info(strWorking)

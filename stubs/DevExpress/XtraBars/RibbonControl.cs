@@ -39,7 +39,7 @@ namespace DevExpress.XtraBars.Ribbon
                 }
                 page.Controls.Add(strip);
                 TabPages.Add(page);
-                Height = ItemSize.Height + strip.PreferredSize.Height + 8;
+                Height = Font.Height + strip.PreferredSize.Height + 16;
             }
             if (StatusBar != null)
                 foreach (BarItem item in StatusBar.ItemLinks) StatusBar.Items.Add(item.StripItem);
