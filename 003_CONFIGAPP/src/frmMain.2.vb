@@ -179,17 +179,16 @@ Partial Public Class frmMain
 
             If My.Settings.MyConnectionString <> String.Empty Then
                 _SQLServerConString = My.Settings.MyConnectionString
-                ' Replace changes every occurrence of the name, and only in _SQLServerConString,
-                ' which the table adapters and clsEmailIMAP use. clsDatabase below receives the
-                ' settings value unchanged.
+                ' Replace changes every occurrence of the name. The corrected _SQLServerConString
+                ' goes to the table adapters, clsEmailIMAP and clsDatabase alike.
                 If _SQLServerConString.Contains("LOGIT_DMS") Then
                     _SQLServerConString = _SQLServerConString.Replace("LOGIT_DMS", "DD_ECM")
                     Logger.Debug("Replaced wrong Database in ConString ... ")
                 End If
                 Logger.Debug($"SQL-Server ConnString is [{_SQLServerConString}]")
 
-                _database = New clsDatabase(MyLogger, My.Settings.MyConnectionString)
-                Success = _database.Init(My.Settings.MyConnectionString)
+                _database = New clsDatabase(MyLogger, _SQLServerConString)
+                Success = _database.Init(_SQLServerConString)
             Else
                 MsgBox("No Databaseconnection configured. (First Start or Appdata not accessible)" & vbNewLine &
                        "Basic-Config will be loaded.", MsgBoxStyle.Information)

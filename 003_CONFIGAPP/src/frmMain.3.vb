@@ -152,7 +152,7 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        MyLogger.Debug = LOG_ERRORS_ONLYCheckBox.Checked
+        MyLogger.Debug = Not LOG_ERRORS_ONLYCheckBox.Checked
         My.Settings.Save()
 
         ' Single quotes in the user name are doubled, so "ab'c" is stored as 'ab''c'. The Boolean

@@ -1,0 +1,159 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Data
+Imports System.Data.SqlClient
+
+Namespace MyDatasetTableAdapters
+
+    '''<summary>
+    '''Represents the connection and commands used to retrieve and save data.
+    '''</summary>
+    <Global.System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     Global.System.ComponentModel.ToolboxItem(true)>  _
+    Public Class TBEMLP_CONFIGTableAdapter
+        Inherits Global.System.ComponentModel.Component
+
+        Private WithEvents _adapter As SqlDataAdapter
+
+        Private _connection As SqlConnection
+
+        Private _commandCollection() As SqlCommand
+
+        Private _clearBeforeFill As Boolean
+
+        Public Sub New()
+            MyBase.New
+            Me.ClearBeforeFill = true
+        End Sub
+
+        Protected Friend ReadOnly Property Adapter() As SqlDataAdapter
+            Get
+                If (Me._adapter Is Nothing) Then
+                    Me.InitAdapter
+                End If
+                Return Me._adapter
+            End Get
+        End Property
+
+        Friend Property Connection() As SqlConnection
+            Get
+                If (Me._connection Is Nothing) Then
+                    Me.InitConnection
+                End If
+                Return Me._connection
+            End Get
+            Set
+                Me._connection = value
+                If (Not (Me.Adapter.InsertCommand) Is Nothing) Then
+                    Me.Adapter.InsertCommand.Connection = value
+                End If
+                If (Not (Me.Adapter.DeleteCommand) Is Nothing) Then
+                    Me.Adapter.DeleteCommand.Connection = value
+                End If
+                If (Not (Me.Adapter.UpdateCommand) Is Nothing) Then
+                    Me.Adapter.UpdateCommand.Connection = value
+                End If
+                For Each command As SqlCommand In Me.CommandCollection
+                    command.Connection = value
+                Next
+            End Set
+        End Property
+
+        Protected ReadOnly Property CommandCollection() As SqlCommand()
+            Get
+                If (Me._commandCollection Is Nothing) Then
+                    Me.InitCommandCollection
+                End If
+                Return Me._commandCollection
+            End Get
+        End Property
+
+        Public Property ClearBeforeFill() As Boolean
+            Get
+                Return Me._clearBeforeFill
+            End Get
+            Set
+                Me._clearBeforeFill = value
+            End Set
+        End Property
+
+        Private Sub InitAdapter()
+            Me._adapter = New SqlDataAdapter()
+            Dim tableMapping As Global.System.Data.Common.DataTableMapping = New Global.System.Data.Common.DataTableMapping()
+            tableMapping.SourceTable = "Table"
+            tableMapping.DataSetTable = "TBEMLP_CONFIG"
+            tableMapping.ColumnMappings.Add("GUID", "GUID")
+            tableMapping.ColumnMappings.Add("CHECK_INTERVALL_MINUTES", "CHECK_INTERVALL_MINUTES")
+            tableMapping.ColumnMappings.Add("LOG_ERRORS_ONLY", "LOG_ERRORS_ONLY")
+            tableMapping.ColumnMappings.Add("ADDED_WHO", "ADDED_WHO")
+            tableMapping.ColumnMappings.Add("ADDED_WHEN", "ADDED_WHEN")
+            tableMapping.ColumnMappings.Add("CHANGED_WHO", "CHANGED_WHO")
+            tableMapping.ColumnMappings.Add("CHANGED_WHEN", "CHANGED_WHEN")
+            Me._adapter.TableMappings.Add(tableMapping)
+            Me._adapter.DeleteCommand = New SqlCommand()
+            Me._adapter.DeleteCommand.Connection = Me.Connection
+            Me._adapter.DeleteCommand.CommandText = "DELETE FROM TBEMLP_CONFIG WHERE (GUID = @Original_GUID)"
+            Me._adapter.DeleteCommand.CommandType = CommandType.Text
+            Me._adapter.DeleteCommand.Parameters.Add(New SqlParameter("@Original_GUID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "GUID", DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand = New SqlCommand()
+            Me._adapter.InsertCommand.Connection = Me.Connection
+            Me._adapter.InsertCommand.CommandText = "INSERT INTO TBEMLP_CONFIG (CHECK_INTERVALL_MINUTES, LOG_ERRORS_ONLY, ADDED_WHO) VALUES (@C"& _
+                "HECK_INTERVALL_MINUTES, @LOG_ERRORS_ONLY, @ADDED_WHO); SELECT GUID, CHECK_INTERVALL_MINUTE"& _
+                "S, LOG_ERRORS_ONLY, ADDED_WHO, ADDED_WHEN, CHANGED_WHO, CHANGED_WHEN FROM TBEMLP_CONFIG WH"& _
+                "ERE (GUID = SCOPE_IDENTITY())"
+            Me._adapter.InsertCommand.CommandType = CommandType.Text
+            Me._adapter.InsertCommand.Parameters.Add(New SqlParameter("@CHECK_INTERVALL_MINUTES", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "CHECK_INTERVALL_MINUTES", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New SqlParameter("@LOG_ERRORS_ONLY", SqlDbType.Bit, 0, ParameterDirection.Input, 0, 0, "LOG_ERRORS_ONLY", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New SqlParameter("@ADDED_WHO", SqlDbType.VarChar, 0, ParameterDirection.Input, 0, 0, "ADDED_WHO", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand = New SqlCommand()
+            Me._adapter.UpdateCommand.Connection = Me.Connection
+            Me._adapter.UpdateCommand.CommandText = "UPDATE TBEMLP_CONFIG SET CHECK_INTERVALL_MINUTES = @CHECK_INTERVALL_MINUTES, LOG_ERRORS_ON"& _
+                "LY = @LOG_ERRORS_ONLY, CHANGED_WHO = @CHANGED_WHO WHERE (GUID = @Original_GUID); SELECT GU"& _
+                "ID, CHECK_INTERVALL_MINUTES, LOG_ERRORS_ONLY, ADDED_WHO, ADDED_WHEN, CHANGED_WHO, CHANGED_"& _
+                "WHEN FROM TBEMLP_CONFIG WHERE (GUID = @GUID)"
+            Me._adapter.UpdateCommand.CommandType = CommandType.Text
+            Me._adapter.UpdateCommand.Parameters.Add(New SqlParameter("@CHECK_INTERVALL_MINUTES", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "CHECK_INTERVALL_MINUTES", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New SqlParameter("@LOG_ERRORS_ONLY", SqlDbType.Bit, 0, ParameterDirection.Input, 0, 0, "LOG_ERRORS_ONLY", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New SqlParameter("@CHANGED_WHO", SqlDbType.VarChar, 0, ParameterDirection.Input, 0, 0, "CHANGED_WHO", DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New SqlParameter("@Original_GUID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "GUID", DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New SqlParameter("@GUID", SqlDbType.Int, 0, ParameterDirection.Input, 0, 0, "GUID", DataRowVersion.Original, false, Nothing, "", "", ""))
+        End Sub
+
+        Private Sub InitConnection()
+            Me._connection = New SqlConnection()
+            Me._connection.ConnectionString = Global.CONFIG_APP.My.MySettings.Default.MyDatasetConnString
+        End Sub
+
+        Private Sub InitCommandCollection()
+            Me._commandCollection = New SqlCommand(0) {}
+            Me._commandCollection(0) = New SqlCommand()
+            Me._commandCollection(0).Connection = Me.Connection
+            Me._commandCollection(0).CommandText = "SELECT GUID, CHECK_INTERVALL_MINUTES, LOG_ERRORS_ONLY, ADDED_WHO, ADDED_WHEN, CHANGED_WHO,"& _
+                " CHANGED_WHEN FROM TBEMLP_CONFIG"
+            Me._commandCollection(0).CommandType = CommandType.Text
+        End Sub
+
+        Public Overloads Overridable Function Fill(ByVal dataTable As MyDataset.TBEMLP_CONFIGDataTable) As Integer
+            Me.Adapter.SelectCommand = Me.CommandCollection(0)
+            If (Me.ClearBeforeFill = true) Then
+                dataTable.Clear
+            End If
+            Dim returnValue As Integer = Me.Adapter.Fill(dataTable)
+            Return returnValue
+        End Function
+
+        Public Overloads Overridable Function Update(ByVal dataTable As MyDataset.TBEMLP_CONFIGDataTable) As Integer
+            Return Me.Adapter.Update(dataTable)
+        End Function
+
+        Public Overloads Overridable Function Update(ByVal dataSet As MyDataset) As Integer
+            Return Me.Adapter.Update(dataSet, "TBEMLP_CONFIG")
+        End Function
+
+        Public Overloads Overridable Function Update(ByVal dataRows() As Global.System.Data.DataRow) As Integer
+            Return Me.Adapter.Update(dataRows)
+        End Function
+    End Class
+
+End Namespace
