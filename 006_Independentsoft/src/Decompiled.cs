@@ -161,33 +161,33 @@ class EnumDescriptions
     {
         switch (e)
         {
-            case PopCommand.Top:
+            case PopCommand.TOP:
                 return ResourceStringLoader.LookupString(22245);
-            case PopCommand.Quit:
+            case PopCommand.QUIT:
                 return ResourceStringLoader.LookupString(22270);
-            case PopCommand.Capa:
+            case PopCommand.CAPA:
                 return ResourceStringLoader.LookupString(22259);
-            case PopCommand.List:
+            case PopCommand.LIST:
                 return ResourceStringLoader.LookupString(22260);
-            case PopCommand.Apop:
+            case PopCommand.APOP:
                 return ResourceStringLoader.LookupString(22156);
-            case PopCommand.Dele:
+            case PopCommand.DELE:
                 return ResourceStringLoader.LookupString(22173);
-            case PopCommand.Pass:
+            case PopCommand.PASS:
                 return ResourceStringLoader.LookupString(22281);
-            case PopCommand.Stat:
+            case PopCommand.STAT:
                 return ResourceStringLoader.LookupString(22274);
-            case PopCommand.Noop:
+            case PopCommand.NOOP:
                 return ResourceStringLoader.LookupString(22279);
-            case PopCommand.Auth:
+            case PopCommand.AUTH:
                 return ResourceStringLoader.LookupString(22296);
-            case PopCommand.Retr:
+            case PopCommand.RETR:
                 return ResourceStringLoader.LookupString(22301);
-            case PopCommand.Uidl:
+            case PopCommand.UIDL:
                 return ResourceStringLoader.LookupString(22294);
-            case PopCommand.Rset:
+            case PopCommand.RSET:
                 return ResourceStringLoader.LookupString(22314);
-            case PopCommand.User:
+            case PopCommand.USER:
                 return ResourceStringLoader.LookupString(22319);
         }
 

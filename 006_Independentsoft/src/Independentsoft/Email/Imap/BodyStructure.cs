@@ -1,5 +1,4 @@
 using Independentsoft.Email.Mime;
-using Independentsoft.Email.Mime.Header;
 
 namespace Independentsoft.Email.Imap
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Independentsoft.Email.Mime;
-using Independentsoft.Email.Mime.Header;
 
 namespace Independentsoft.Email.Imap
 {

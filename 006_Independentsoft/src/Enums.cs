@@ -1,0 +1,66 @@
+internal enum PopCommand
+{
+    USER,
+    PASS,
+    APOP,
+    AUTH,
+    STAT,
+    LIST,
+    UIDL,
+    RETR,
+    TOP,
+    DELE,
+    RSET,
+    NOOP,
+    CAPA,
+    STLS,
+    QUIT
+}
+
+internal enum RecordKind
+{
+    None,
+    Text,
+    Html,
+    Header,
+    Body,
+    Mixed,
+    Alternative,
+    Related,
+    Signed,
+    Encrypted,
+    Attachment,
+    Report,
+    Digest
+}
+
+internal enum ErrorKind
+{
+    None,
+    Unknown,
+    ConnectionFailed,
+    ConnectionClosed,
+    Timeout,
+    ServerError,
+    ServerBusy,
+    Unavailable,
+    NotSupported,
+    BadCommand,
+    BadParameter,
+    ParseError,
+    InvalidState,
+    TlsRequired,
+    AuthenticationRequired,
+    AuthenticationFailed,
+    PermissionDenied,
+    TooManyConnections,
+    InUse,
+    Expired,
+    QuotaExceeded,
+    MailboxFull,
+    TryCreate,
+    FolderExists,
+    FolderReadOnly,
+    FolderNotFound,
+    MessageNotFound
+}

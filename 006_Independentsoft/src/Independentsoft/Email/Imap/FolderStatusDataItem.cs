@@ -1,0 +1,10 @@
+namespace Independentsoft.Email.Imap
+{
+	public enum FolderStatusDataItem
+	{
+		Messages,
+		Recent,
+		NextUID,
+		ValidityUID
+	}
+}

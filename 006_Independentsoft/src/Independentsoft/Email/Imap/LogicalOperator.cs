@@ -1,0 +1,8 @@
+namespace Independentsoft.Email.Imap
+{
+	public enum LogicalOperator
+	{
+		And,
+		Or
+	}
+}

@@ -1,0 +1,8 @@
+namespace Independentsoft.Email.Mime
+{
+	public enum ContentDispositionType
+	{
+		Inline,
+		Attachment
+	}
+}

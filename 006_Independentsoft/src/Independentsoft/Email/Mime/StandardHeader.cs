@@ -1,0 +1,36 @@
+namespace Independentsoft.Email.Mime
+{
+	public enum StandardHeader
+	{
+		ResentDate,
+		ResentFrom,
+		ResentSender,
+		ResentTo,
+		ResentCc,
+		ResentBcc,
+		ResentMessageID,
+		From,
+		Sender,
+		ReplyTo,
+		To,
+		Cc,
+		Bcc,
+		MessageID,
+		InReplyTo,
+		References,
+		Subject,
+		Comments,
+		Keywords,
+		Date,
+		ReturnPath,
+		Received,
+		MimeVersion,
+		ContentType,
+		ContentID,
+		ContentTransferEncoding,
+		ContentDescription,
+		ContentDisposition,
+		ContentLocation,
+		ContentLength
+	}
+}

@@ -1,0 +1,4 @@
+namespace Independentsoft.Email
+{
+	public delegate void WriteLogEventHandler(object sender, WriteLogEventArgs e);
+}
