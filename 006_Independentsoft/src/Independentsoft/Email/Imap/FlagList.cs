@@ -18,7 +18,7 @@ namespace Independentsoft.Email.Imap
 
 			for (int i = 0; i < rFlags.Length; i++)
 			{
-				if (rFlags[i].StartsWith("//"))
+				if (rFlags[i].StartsWith("\\"))
 				{
 					list.Add(rFlags[i].Substring(1));
 				}

@@ -82,7 +82,7 @@ namespace Independentsoft.Email.Mime
 			{
 				return text2;
 			}
-			return text + "@" + text2;
+			return text + text2;
 		}
 
 		public string Name
