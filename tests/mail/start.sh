@@ -13,7 +13,7 @@ alive() { # pid is running and not a zombie
   local st; st=$(sed 's/.*) //' "/proc/$1/stat" 2>/dev/null) && [ -n "$1" ] && [ "${st%% *}" != Z ]
 }
 pids() { cat "$S/dovecot/run/master.pid" 2>/dev/null || true; tr -d ' ' 2>/dev/null < "$S/postfix/queue/pid/master.pid" || true; }
-listening() { ss -ltnH "sport = :$1" | grep -q '127.0.0.1'; }
+listening() { grep -q " 0100007F:$(printf %04X $1) 00000000:0000 0A " /proc/net/tcp; }  # 127.0.0.1:port LISTEN
 facts() {
   echo "Mail servers on 127.0.0.1 (state in $S):"
   echo "  SMTP 25 (plain, STARTTLS may), 587 (STARTTLS + AUTH), 465 (SSL + AUTH)"
@@ -55,13 +55,13 @@ d=$S; while [ "$d" != / ]; do d=$(dirname "$d"); chmod o+x "$d"; done
 if [ ! -s "$S/cert.pem" ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -keyout "$S/key.pem" -out "$S/cert.pem" \
     -subj "/CN=emlp-mail-$(hostname)-$(date +%s)-$$" \
-    -addext "subjectAltName=DNS:localhost,DNS:$(hostname),IP:127.0.0.1" \
+    -addext "subjectAltName=DNS:localhost,DNS:$(hostname),IP:127.0.0.1,DNS:127.0.0.1" \
     -addext "basicConstraints=critical,CA:TRUE" 2>/dev/null
   chmod 600 "$S/key.pem"
 fi
 if ! cmp -s "$S/cert.pem" /usr/local/share/ca-certificates/emlp-mail.crt; then
   cp "$S/cert.pem" /usr/local/share/ca-certificates/emlp-mail.crt
-  update-ca-certificates >/dev/null 2>&1
+  update-ca-certificates >/dev/null
 fi
 
 # Users
@@ -87,6 +87,15 @@ auth_mechanisms = plain login
 auth_failure_delay = 0
 first_valid_uid = 8
 mail_location = maildir:~/Maildir
+namespace inbox {
+  inbox = yes
+  separator = /
+}
+# no delay after a failed login: the first passdb only adds nodelay, kept when the next one fails
+passdb {
+  driver = static
+  args = nopassword=y noauthenticate=y nodelay=y
+}
 passdb {
   driver = passwd-file
   args = $S/users
@@ -133,7 +142,7 @@ service auth {
 }
 EOF
 
-cat > "$S/postfix/etc/main.cf.new" <<EOF
+cat > "$S/postfix/etc/main.cf" <<EOF
 compatibility_level = 3.6
 queue_directory = $S/postfix/queue
 data_directory = $S/postfix/data
@@ -161,10 +170,6 @@ smtpd_sasl_path = $S/dovecot/run/auth-postfix
 smtpd_sasl_auth_enable = yes
 smtpd_relay_restrictions = permit_mynetworks, permit_sasl_authenticated, reject_unauth_destination
 EOF
-# Postfix waits until a new main.cf is about 2 s old: keep an unchanged one, age a new one
-if cmp -s "$S/postfix/etc/main.cf.new" "$S/postfix/etc/main.cf"; then rm "$S/postfix/etc/main.cf.new"
-else mv "$S/postfix/etc/main.cf.new" "$S/postfix/etc/main.cf"; touch -d '-1 minute' "$S/postfix/etc/main.cf"; fi
-
 auth="-o smtpd_tls_auth_only=yes -o smtpd_client_restrictions=permit_sasl_authenticated,reject"
 cat > "$S/postfix/etc/master.cf" <<EOF
 127.0.0.1:25  inet n - n - - smtpd
@@ -196,7 +201,10 @@ scache    unix - - n - 1 scache
 postlog   unix-dgram n - n - 1 postlogd
 EOF
 
+# Postfix waits until freshly written files are about 2 s old: age them
+touch -d '-1 minute' "$S"/postfix/etc/*
 # Start, stdio detached (a pipe reading this script must close)
+: > "$S/log/start.log"
 dovecot -c "$S/dovecot.conf" </dev/null >>"$S/log/start.log" 2>&1 || { cat "$S/log/start.log" >&2; exit 1; }
 postfix -c "$S/postfix/etc" start </dev/null >>"$S/log/start.log" 2>&1 || { cat "$S/log/start.log" "$S/log/postfix.log" >&2; exit 1; }
 for i in $(seq 100); do
