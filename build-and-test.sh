@@ -5,15 +5,22 @@ set -u
 cd "$(dirname "$0")"
 state=${EMLP_STATE:-/tmp/emlp-ci}
 mkdir -p "$state"
+started=""
+listening() { grep -qi ":$(printf '%04X' "$1") 00000000:0000 0A" /proc/net/tcp; }
 stop() {
-  [ -f tests/mail/stop.sh ] && bash tests/mail/stop.sh "$state/mail" >/dev/null 2>&1
-  [ -f stubs/SqlServer/stop.sh ] && bash stubs/SqlServer/stop.sh "$state/sql" >/dev/null 2>&1
+  case "$started" in *mail*) bash tests/mail/stop.sh "$state/mail" >/dev/null 2>&1;; esac
+  case "$started" in *sql*) bash stubs/SqlServer/stop.sh "$state/sql" >/dev/null 2>&1;; esac
 }
 trap stop EXIT
 
 dotnet build EmailProfiler.sln -nologo -v:q || { echo "0 passed, 1 failed"; exit 1; }
-[ -f tests/mail/start.sh ] && { bash tests/mail/start.sh "$state/mail" || { echo "0 passed, 1 failed"; exit 1; }; }
-[ -f stubs/SqlServer/start.sh ] && { bash stubs/SqlServer/start.sh "$state/sql" 1433 || { echo "0 passed, 1 failed"; exit 1; }; }
+# Servers already running here (a developer's) are used as they are and left running.
+if ! listening 143; then
+  started="$started mail"; bash tests/mail/start.sh "$state/mail" >/dev/null || { echo "0 passed, 1 failed"; exit 1; }
+fi
+if [ -f stubs/SqlServer/start.sh ] && ! listening 1433; then
+  started="$started sql"; bash stubs/SqlServer/start.sh "$state/sql" 1433 || { echo "0 passed, 1 failed"; exit 1; }
+fi
 
 passed=0; failed=0
 for proj in tests/*/*.vbproj tests/*/*.csproj; do
