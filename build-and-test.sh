@@ -23,7 +23,7 @@ if [ -f stubs/SqlServer/start.sh ] && ! listening 1433; then
 fi
 
 passed=0; failed=0
-for proj in tests/*/*.vbproj tests/*/*.csproj; do
+for proj in $(dotnet sln EmailProfiler.sln list | grep -E "^tests/.*proj$"); do
   [ -f "$proj" ] || continue
   out=$(xvfb-run -a dotnet test "$proj" --no-build -nologo 2>&1); rc=$?
   echo "$out" | grep -E "^\s*(Passed|Failed)!|\[FAIL\]|Error Message|error" | head -60
