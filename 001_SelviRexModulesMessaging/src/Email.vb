@@ -9,7 +9,7 @@ Imports SelviRex.Modules.Logging
 ''' </summary>
 Public Class Email
 
-    Private ReadOnly _logger As Logger
+    Private ReadOnly _logger As SelviRex.Modules.Logging.Logger
     Private ReadOnly _logConfig As LogConfig
     ''' <summary>
     ''' Set only by New_EmailISoft. It holds the last connect, send or general error message of its
@@ -138,6 +138,16 @@ Public Class Email
         Dim _mailWriterType As Type = assembly.GetType("System.Net.Mail.MailWriter")
         'Create a stream where the message will be saved to
         Try
+            If _mailWriterType Is Nothing Then
+                ' Mono's System.Net.Mail has no MailWriter; its SmtpClient writes the .eml into a pickup folder instead.
+                Dim pickup = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+                Using client As New System.Net.Mail.SmtpClient With {.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.SpecifiedPickupDirectory, .PickupDirectoryLocation = pickup}
+                    client.Send(Message)
+                End Using
+                IO.File.Copy(IO.Directory.GetFiles(pickup)(0), Filename, True)
+                IO.Directory.Delete(pickup, True)
+                Return True
+            End If
             'Create an instance of the internal class MailWriter so we can save the message
             Using _fileStream = New System.IO.FileStream(Filename, System.IO.FileMode.Create)
                 Dim _mailWriterContructor = _mailWriterType.GetConstructor(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic, Nothing, New System.Type() {GetType(System.IO.Stream)}, Nothing)
@@ -166,7 +176,7 @@ Public Class Email
             Dim client As New Independentsoft.Email.Imap.ImapClient(MYMAIL_SERVER, MYMAIL_PORT)
             client.Connect()
             client.Login(MYMAIL_USER, MYMAIL_USER_PW)
-            client.SelectFolder("Inbox")
+            client.SelectFolder(INBOXNAME)
             Dim envelopes() As Independentsoft.Email.Imap.Envelope = client.ListMessages()
 
             For i As Integer = 0 To envelopes.Length - 1

@@ -127,10 +127,10 @@ Public Class Email2
 
         Try
 
-            Logger.Debug("Fetching Inbox")
+            Logger.Debug("Fetching Folder [{0}]", pFolder)
             ' Selecting a folder needs an authenticated session, so success here confirms the
             ' login.
-            Dim X = pClient.SelectInbox()
+            Dim X = pClient.Select(pFolder)
 
             Logger.Debug("Test succeeded!")
             Return True
@@ -144,13 +144,13 @@ Public Class Email2
     End Function
 
     Public Function Test_SMTPLogin(pClient As SMTP) As Boolean
-        Logger.Info("Testing Login to IMAP Server")
+        Logger.Info("Testing Login to SMTP Server")
 
         Try
             ' Asking for the supported extensions needs a live connection, so success here
             ' confirms the session.
             Dim Extensions = pClient.SupportedExtensions()
-            Dim ExtensionsStr = (From ex As SmtpExtension In Extensions Select ex.ToString).ToArray()
+            Dim ExtensionsStr = (From ex As SmtpExtension In Extensions Select Extension = ex.ToString).ToArray()
             Logger.Debug("Supported Extensions: ")
             Logger.Debug(String.Join(", ", ExtensionsStr))
 
