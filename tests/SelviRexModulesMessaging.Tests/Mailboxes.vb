@@ -60,13 +60,14 @@ Friend Module Mailboxes
         Return WithInbox(pUser, pPassword, Function(f) f.Search(SearchQuery.NotSeen).Count)
     End Function
 
-    ''' <summary>A mail from msg2 with an attachment "a.txt", as MimeKit writes it.</summary>
+    ''' <summary>A mail from msg2 (without a Subject header when pSubject is Nothing) with an attachment "a.txt" for each content, as MimeKit writes it.</summary>
     Public Function NewMime(pTo As String, pSubject As String, ParamArray pAttachments As String()) As MimeMessage
         Dim Body As New BodyBuilder With {.TextBody = "Hello"}
         For Each Content In pAttachments
             Body.Attachments.Add("a.txt", System.Text.Encoding.UTF8.GetBytes(Content))
         Next
-        Dim Mail As New MimeMessage With {.Subject = pSubject, .Body = Body.ToMessageBody()}
+        Dim Mail As New MimeMessage With {.Subject = If(pSubject, ""), .Body = Body.ToMessageBody()}
+        If pSubject Is Nothing Then Mail.Headers.Remove(HeaderId.Subject)
         Mail.From.Add(MailboxAddress.Parse(User2))
         Mail.To.Add(MailboxAddress.Parse(pTo))
         Return Mail
