@@ -1,5 +1,6 @@
 // Stands in for the Independentsoft e-mail library's Mime.Message (not served): parses a message
 // with MimeKit, or builds one in code and turns it into a MimeKit message for sending.
+using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Text;
@@ -11,6 +12,7 @@ namespace Independentsoft.Email.Mime
     {
         private readonly MailboxCollection to = new MailboxCollection();
         private readonly BodyPartCollection bodyParts = new BodyPartCollection();
+        private readonly MimeMessage parsed;
 
         public Message()
         {
@@ -26,6 +28,8 @@ namespace Independentsoft.Email.Mime
 
         internal Message(MimeMessage mime)
         {
+            parsed = mime;
+            Date = mime.Date.LocalDateTime;
             foreach (MailboxAddress address in mime.From.Mailboxes)
             {
                 From = new Mailbox(address.Address, address.Name);
@@ -76,6 +80,8 @@ namespace Independentsoft.Email.Mime
 
         public string MessageID { get; private set; }
 
+        public DateTime Date { get; private set; }
+
         public BodyPartCollection BodyParts
         {
             get { return bodyParts; }
@@ -92,6 +98,12 @@ namespace Independentsoft.Email.Mime
                 }
             }
             return attachments.ToArray();
+        }
+
+        // Writes the message as an .eml file: a parsed message as it came, else the one built in code.
+        public void Save(string file)
+        {
+            (parsed ?? ToMimeMessage()).WriteTo(file);
         }
 
         internal MimeMessage ToMimeMessage()
