@@ -288,6 +288,7 @@ Partial Public Class frmMain
                 MyConnectionString = Connection
                 My.Settings.MyConnectionString = MyConnectionString
 
+                If _database Is Nothing Then _database = New clsDatabase(MyLogger, MyConnectionString)
                 _database.Init(MyConnectionString)
                 My.Settings.Save()
 

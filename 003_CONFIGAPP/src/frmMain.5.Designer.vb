@@ -24,14 +24,31 @@ Partial Class frmMain
             .TBEMLP_HISTORYTableAdapter = Me.TBEMLP_HISTORYTableAdapter,
             .TBEMLP_CONFIGTableAdapter = Me.TBEMLP_CONFIGTableAdapter}
 
-        ' Binding sources: the child ones follow the relations of MyDataset.
-        Me.TBEMLP_POLL_PROFILESBindingSource = New BindingSource(Me.components) With {.DataSource = Me.MyDataset, .DataMember = "TBEMLP_POLL_PROFILES"}
-        Me.TBEMLP_POLL_PROCESSBindingSource = New BindingSource(Me.components) With {.DataSource = Me.TBEMLP_POLL_PROFILESBindingSource, .DataMember = "FK_TBEMLP_POLL_PROCESS_PROFILE_ID"}
-        Me.TBEMLP_POLL_STEPSBindingSource = New BindingSource(Me.components) With {.DataSource = Me.TBEMLP_POLL_PROCESSBindingSource, .DataMember = "FK_TBEMLP_POLL_STEPS_PROCESS_ID"}
-        Me.TBEMLP_POLL_INDEXING_STEPSBindingSource = New BindingSource(Me.components) With {.DataSource = Me.TBEMLP_POLL_STEPSBindingSource, .DataMember = "FK_TBEMLP_POLL_INDEXING_STEPS_STEP_ID"}
-        Me.TBDD_EMAIL_ACCOUNTBindingSource = New BindingSource(Me.components) With {.DataSource = Me.MyDataset, .DataMember = "TBDD_EMAIL_ACCOUNT"}
-        Me.TBEMLP_HISTORYBindingSource = New BindingSource(Me.components) With {.DataSource = Me.MyDataset, .DataMember = "TBEMLP_HISTORY"}
-        Me.TBEMLP_CONFIGBindingSource = New BindingSource(Me.components) With {.DataSource = Me.MyDataset, .DataMember = "TBEMLP_CONFIG"}
+        ' Binding sources, initialized at the end once the controls exist; the child ones follow
+        ' the relations of MyDataset.
+        Me.TBEMLP_POLL_PROFILESBindingSource = New BindingSource(Me.components)
+        Me.TBEMLP_POLL_PROCESSBindingSource = New BindingSource(Me.components)
+        Me.TBEMLP_POLL_STEPSBindingSource = New BindingSource(Me.components)
+        Me.TBEMLP_POLL_INDEXING_STEPSBindingSource = New BindingSource(Me.components)
+        Me.TBDD_EMAIL_ACCOUNTBindingSource = New BindingSource(Me.components)
+        Me.TBEMLP_HISTORYBindingSource = New BindingSource(Me.components)
+        Me.TBEMLP_CONFIGBindingSource = New BindingSource(Me.components)
+        Dim sources() As BindingSource = {Me.TBEMLP_POLL_INDEXING_STEPSBindingSource, Me.TBEMLP_POLL_STEPSBindingSource, Me.TBEMLP_POLL_PROCESSBindingSource,
+            Me.TBEMLP_POLL_PROFILESBindingSource, Me.TBDD_EMAIL_ACCOUNTBindingSource, Me.TBEMLP_HISTORYBindingSource, Me.TBEMLP_CONFIGBindingSource}
+        For Each source As System.ComponentModel.ISupportInitialize In sources
+            source.BeginInit()
+        Next
+        Me.TBEMLP_POLL_PROFILESBindingSource.DataSource = Me.MyDataset
+        Me.TBEMLP_POLL_PROFILESBindingSource.DataMember = "TBEMLP_POLL_PROFILES"
+        FollowRelation(Me.TBEMLP_POLL_PROFILESBindingSource, Me.TBEMLP_POLL_PROCESSBindingSource, "FK_TBEMLP_POLL_PROCESS_PROFILE_ID")
+        FollowRelation(Me.TBEMLP_POLL_PROCESSBindingSource, Me.TBEMLP_POLL_STEPSBindingSource, "FK_TBEMLP_POLL_STEPS_PROCESS_ID")
+        FollowRelation(Me.TBEMLP_POLL_STEPSBindingSource, Me.TBEMLP_POLL_INDEXING_STEPSBindingSource, "FK_TBEMLP_POLL_INDEXING_STEPS_STEP_ID")
+        Me.TBDD_EMAIL_ACCOUNTBindingSource.DataSource = Me.MyDataset
+        Me.TBDD_EMAIL_ACCOUNTBindingSource.DataMember = "TBDD_EMAIL_ACCOUNT"
+        Me.TBEMLP_HISTORYBindingSource.DataSource = Me.MyDataset
+        Me.TBEMLP_HISTORYBindingSource.DataMember = "TBEMLP_HISTORY"
+        Me.TBEMLP_CONFIGBindingSource.DataSource = Me.MyDataset
+        Me.TBEMLP_CONFIGBindingSource.DataMember = "TBEMLP_CONFIG"
 
         Me.BackgroundWorker1 = New System.ComponentModel.BackgroundWorker() With {.WorkerReportsProgress = True}
         Me.FolderBrowserDialog1 = New FolderBrowserDialog()
@@ -99,7 +116,7 @@ Partial Class frmMain
         AddField(page, "Profile name", Me.PROFILE_NAMETextBox, 345, 56, 250, Me.TBEMLP_POLL_PROFILESBindingSource, "PROFILE_NAME")
         AddField(page, "Poll type", Me.POLL_TYPEComboBox, 345, 82, 120, Me.TBEMLP_POLL_PROFILESBindingSource, "POLL_TYPE")
         AddField(page, "E-mail account", Me.ComboBox1, 345, 108, 250, Nothing, Nothing)
-        Me.ComboBox1.DataBindings.Add(New Binding("SelectedValue", Me.TBEMLP_POLL_PROFILESBindingSource, "EMAIL_CONF_ID", True))
+        Me.ComboBox1.DataBindings.Add(New Binding("SelectedValue", Me.TBEMLP_POLL_PROFILESBindingSource, "EMAIL_CONF_ID", True, DataSourceUpdateMode.OnPropertyChanged))
         AddField(page, "Comment", Me.COMMENTTextBox, 345, 134, 250, Me.TBEMLP_POLL_PROFILESBindingSource, "COMMENT")
         AddField(page, Nothing, Me.TextBox1, 720, 134, 80, Nothing, Nothing)
         AddField(page, "Active", Me.ACTIVECheckBox, 345, 160, 120, Me.TBEMLP_POLL_PROFILESBindingSource, "ACTIVE")
@@ -109,8 +126,7 @@ Partial Class frmMain
         AddField(page, Nothing, Me.CHANGED_WHENTextBox, 590, 212, 140, Me.TBEMLP_POLL_PROFILESBindingSource, "CHANGED_WHEN")
 
         Me.XtraTabControl1 = New DevExpress.XtraTab.XtraTabControl()
-        Me.XtraTabControl1.SetBounds(5, 240, 975, 385)
-        Me.XtraTabControl1.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
+        Me.XtraTabControl1.SetBounds(5, 240, 975, 400)
         Me.XtraTabPage1 = New DevExpress.XtraTab.XtraTabPage() With {.Text = "Processes"}
         Me.XtraTabPage2 = New DevExpress.XtraTab.XtraTabPage() With {.Text = "Working Steps"}
         Me.XtraTabPage3 = New DevExpress.XtraTab.XtraTabPage() With {.Text = "Indexing Steps"}
@@ -197,10 +213,10 @@ Partial Class frmMain
         Me.ADDED_WHENTextBox1 = New TextBox() With {.ReadOnly = True}
         Me.CHANGED_WHOProcessTextBox = New TextBox() With {.ReadOnly = True}
         Me.CHANGED_WHENTextBox1 = New TextBox() With {.ReadOnly = True}
-        AddField(page, "Added", Me.ADDED_WHOTextBox1, 580, 264, 120, bs, "ADDED_WHO")
-        AddField(page, Nothing, Me.ADDED_WHENTextBox1, 825, 264, 140, bs, "ADDED_WHEN")
-        AddField(page, "Changed", Me.CHANGED_WHOProcessTextBox, 580, 290, 120, bs, "CHANGED_WHO")
-        AddField(page, Nothing, Me.CHANGED_WHENTextBox1, 825, 290, 140, bs, "CHANGED_WHEN")
+        AddField(page, "Added", Me.ADDED_WHOTextBox1, 260, 316, 120, bs, "ADDED_WHO")
+        AddField(page, Nothing, Me.ADDED_WHENTextBox1, 505, 316, 140, bs, "ADDED_WHEN")
+        AddField(page, "Changed", Me.CHANGED_WHOProcessTextBox, 260, 342, 120, bs, "CHANGED_WHO")
+        AddField(page, Nothing, Me.CHANGED_WHENTextBox1, 505, 342, 140, bs, "CHANGED_WHEN")
         page.Controls.Add(Me.BindingNavigator2)
 
         '--- 0.1 Working steps of the process
@@ -465,9 +481,43 @@ Partial Class frmMain
         Me.Controls.Add(Me.StatusStrip1)
         Me.Controls.Add(Me.ToolStrip1)
         Me.Text = "EMLProfiler - Configuration"
+        ' Children first, so that each one has its list when its parent tells of its first row.
+        For Each source As System.ComponentModel.ISupportInitialize In sources
+            source.EndInit()
+        Next
     End Sub
 
-    ''' <summary>A caption (when given) and the control beside it, bound to column when a source is given.</summary>
+    ''' <summary>
+    ''' Keeps child on the rows of the relation that belong to parent's current row and gives new
+    ''' child rows that row's key. Child is bound to its own table and filtered: under Mono a
+    ''' BindingSource chained through a relation fails (and loses the relation) while a list above
+    ''' it is empty.
+    ''' </summary>
+    Private Sub FollowRelation(parent As BindingSource, child As BindingSource, relationName As String)
+        Dim relation As DataRelation = Me.MyDataset.Relations(relationName)
+        Dim column As DataColumn = relation.ChildColumns(0)
+        child.DataSource = Me.MyDataset
+        child.DataMember = relation.ChildTable.TableName
+        Dim follow As EventHandler =
+            Sub(sender As Object, e As EventArgs)
+                Dim key As Object = DBNull.Value
+                If parent.Position >= 0 AndAlso parent.Position < parent.Count Then
+                    key = CType(parent.Current, DataRowView)(relation.ParentColumns(0).ColumnName)
+                End If
+                column.DefaultValue = key
+                Dim filter As String = column.ColumnName & If(IsDBNull(key), " IS NULL", " = " & CStr(key))
+                If child.Filter <> filter Then child.Filter = filter
+            End Sub
+        AddHandler parent.CurrentChanged, follow
+        AddHandler parent.CurrentItemChanged, follow
+        AddHandler CType(child, System.ComponentModel.ISupportInitializeNotification).Initialized, follow
+    End Sub
+
+    ''' <summary>
+    ''' A caption (when given) and the control beside it, bound to column when a source is given. The
+    ''' binding writes on each change: the saves stamp CHANGED_WHO by setting a text box, and under
+    ''' Mono EndEdit does not read the controls.
+    ''' </summary>
     Private Shared Sub AddField(parent As Control, caption As String, field As Control, x As Integer, y As Integer, width As Integer,
                                 source As BindingSource, column As String)
         If caption IsNot Nothing Then
@@ -483,7 +533,7 @@ Partial Class frmMain
         ElseIf TypeOf field Is NumericUpDown Then
             name = "Value"
         End If
-        field.DataBindings.Add(New Binding(name, source, column, True))
+        field.DataBindings.Add(New Binding(name, source, column, True, DataSourceUpdateMode.OnPropertyChanged))
     End Sub
 
     ''' <summary>A binding navigator over source with its standard items (Nothing: left out) and the given extra buttons.</summary>
@@ -527,7 +577,6 @@ Partial Class frmMain
         grid.MainView = view
         grid.DataSource = source
         grid.ReadOnly = True
-        grid.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left
     End Sub
 
 End Class
