@@ -58,7 +58,7 @@ Partial Class frmMain
         Me.tsbtnRunProfiles = New ToolStripButton("Run profiles of the account")
         Me.tsbtnRunLocalMail = New ToolStripButton("Run .eml files")
         Me.ToolStripLabel5 = New ToolStripLabel("E-mail account ID:")
-        Me.ToolStripEmailAccountID = New ToolStripTextBox() With {.Width = 140}
+        Me.ToolStripEmailAccountID = New ToolStripTextBox() With {.AutoSize = False, .Width = 140}
         Me.ToolStrip1.Items.AddRange(New ToolStripItem() {Me.tsbtnRunProfiles, Me.tsbtnRunLocalMail, Me.ToolStripLabel5, Me.ToolStripEmailAccountID})
         Me.StatusStrip1 = New StatusStrip()
         Me.tslblstatus = New ToolStripStatusLabel()
@@ -102,7 +102,7 @@ Partial Class frmMain
         page.Controls.Add(Me.GridControl4)
         Me.GUIDTextBox = New TextBox() With {.ReadOnly = True}
         Me.PROFILE_NAMETextBox = New TextBox()
-        Me.POLL_TYPEComboBox = New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList}
+        Me.POLL_TYPEComboBox = New ComboBox()
         Me.POLL_TYPEComboBox.Items.AddRange(New Object() {"IMAP", "POP"})
         Me.ComboBox1 = New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "NAME", .ValueMember = "GUID", .DataSource = Me.MyDataset.TBDD_EMAIL_ACCOUNT}
         Me.COMMENTTextBox = New TextBox()
@@ -416,7 +416,7 @@ Partial Class frmMain
         Me.EMAIL_PWTextBox = New TextBox() With {.ReadOnly = True}
         Me.PORTTextBox = New TextBox()
         Me.PORT_INTextBox = New TextBox()
-        Me.AUTH_TYPEComboBox = New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList}
+        Me.AUTH_TYPEComboBox = New ComboBox()
         Me.AUTH_TYPEComboBox.Items.AddRange(New Object() {"NONE", "SSL", "TLS"})
         Me.ARCHIVE_FOLDERTextBox = New TextBox()
         Me.ACTIVECheckBox4 = New CheckBox()
@@ -511,6 +511,8 @@ Partial Class frmMain
         AddHandler parent.CurrentChanged, follow
         AddHandler parent.CurrentItemChanged, follow
         AddHandler CType(child, System.ComponentModel.ISupportInitializeNotification).Initialized, follow
+        ' Again before a new child row: a parent row saved since then has its key from the database.
+        AddHandler child.AddingNew, Sub(sender As Object, e As System.ComponentModel.AddingNewEventArgs) follow(sender, e)
     End Sub
 
     ''' <summary>
@@ -542,7 +544,14 @@ Partial Class frmMain
                                      sep1 As ToolStripSeparator, [next] As ToolStripButton, last As ToolStripButton, sep2 As ToolStripSeparator,
                                      ParamArray extra() As ToolStripButton)
         nav.BindingSource = source
-        nav.AddNewItem = addNew
+        ' The add button is not the navigator's AddNewItem: under Mono BindingSource.AddNew leaves
+        ' the position on the old row, so the button moves to the new row itself.
+        If addNew IsNot Nothing Then
+            AddHandler addNew.Click, Sub(sender As Object, e As EventArgs)
+                                         source.AddNew()
+                                         source.Position = source.Count - 1
+                                     End Sub
+        End If
         nav.CountItem = count
         nav.DeleteItem = delete
         nav.MoveFirstItem = first
