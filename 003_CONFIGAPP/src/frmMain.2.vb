@@ -446,8 +446,9 @@ Partial Public Class frmMain
 
 
     Private Sub btnShowLogpath_Click(sender As Object, e As EventArgs) Handles btnShowLogpath.Click
-        ' The log directory opens in the shell's default handler for folders.
-        Process.Start(MyLogger.LogDirectory)
+        ' The log directory opens in the shell's default handler for folders; Mono starts none for
+        ' a folder, so there xdg-open is called by name.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", MyLogger.LogDirectory) Else Process.Start(MyLogger.LogDirectory)
     End Sub
 
     Private Sub TBEMLP_POLL_PROFILESBindingNavigatorSaveItem_Click(sender As Object, e As EventArgs)

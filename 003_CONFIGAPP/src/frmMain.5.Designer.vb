@@ -471,6 +471,12 @@ Partial Class frmMain
         Me.GroupBox4.Controls.AddRange(New Control() {Me.txthtmlEmail, Me.btnTestRegEx, Me.Label14, Me.txtResultRegEx})
         page.Controls.AddRange(New Control() {Me.Label8, Me.txtRegex1, Me.btnsaveRegex, Me.Label13, Me.txtRegex2, Me.Button5, Me.GroupBox4})
 
+        ShowSavedRows(Me.TBEMLP_POLL_PROFILESTableAdapter.Adapter, Me.TBEMLP_POLL_PROFILESBindingSource)
+        ShowSavedRows(Me.TBEMLP_POLL_PROCESSTableAdapter.Adapter, Me.TBEMLP_POLL_PROCESSBindingSource)
+        ShowSavedRows(Me.TBEMLP_POLL_STEPSTableAdapter.Adapter, Me.TBEMLP_POLL_STEPSBindingSource)
+        ShowSavedRows(Me.TBEMLP_POLL_INDEXING_STEPSTableAdapter.Adapter, Me.TBEMLP_POLL_INDEXING_STEPSBindingSource)
+        ShowSavedRows(Me.TBDD_EMAIL_ACCOUNTTableAdapter.Adapter, Me.TBDD_EMAIL_ACCOUNTBindingSource)
+
         ' The handlers that carry no Handles clause.
         AddHandler Me.btnCheckIMAPObjects.Click, AddressOf Me.btnCheckIMAPObjects_Click
         AddHandler Me.AUTH_TYPEComboBox.SelectedIndexChanged, AddressOf Me.AUTH_TYPEComboBox_SelectedIndexChanged
@@ -513,6 +519,16 @@ Partial Class frmMain
         AddHandler CType(child, System.ComponentModel.ISupportInitializeNotification).Initialized, follow
         ' Again before a new child row: a parent row saved since then has its key from the database.
         AddHandler child.AddingNew, Sub(sender As Object, e As System.ComponentModel.AddingNewEventArgs) follow(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Shows what a save read back (the new GUID, the dates) once the save is done: under Mono a
+    ''' binding does not follow the changes of a row that was added through the binding source.
+    ''' </summary>
+    Private Sub ShowSavedRows(adapter As System.Data.SqlClient.SqlDataAdapter, source As BindingSource)
+        AddHandler adapter.RowUpdated, Sub(sender As Object, e As System.Data.SqlClient.SqlRowUpdatedEventArgs)
+                                           If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(Sub() source.ResetBindings(False)))
+                                       End Sub
     End Sub
 
     ''' <summary>
