@@ -104,7 +104,10 @@ Partial Class frmMain
         Me.PROFILE_NAMETextBox = New TextBox()
         Me.POLL_TYPEComboBox = New ComboBox()
         Me.POLL_TYPEComboBox.Items.AddRange(New Object() {"IMAP", "POP"})
-        Me.ComboBox1 = New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "NAME", .ValueMember = "GUID", .DataSource = Me.MyDataset.TBDD_EMAIL_ACCOUNT}
+        ' The accounts through a binding source of their own: the same rows as the accounts page (Mono
+        ' fails to add a row to a table that two views show) without moving its position.
+        Me.ComboBox1 = New ComboBox() With {.DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "NAME", .ValueMember = "GUID",
+                                            .DataSource = New BindingSource(Me.TBDD_EMAIL_ACCOUNTBindingSource, "")}
         Me.COMMENTTextBox = New TextBox()
         Me.TextBox1 = New TextBox() With {.ReadOnly = True}
         Me.ACTIVECheckBox = New CheckBox()
@@ -551,7 +554,29 @@ Partial Class frmMain
         ElseIf TypeOf field Is NumericUpDown Then
             name = "Value"
         End If
-        field.DataBindings.Add(New Binding(name, source, column, True, DataSourceUpdateMode.OnPropertyChanged))
+        Dim binding As New Binding(name, source, column, True, DataSourceUpdateMode.OnPropertyChanged)
+        ' An empty box stands for no value (Mono would parse "" as a number and fail).
+        AddHandler binding.Parse, Sub(sender As Object, e As ConvertEventArgs)
+                                      If TypeOf e.Value Is String AndAlso CStr(e.Value) = "" AndAlso e.DesiredType IsNot GetType(String) Then e.Value = DBNull.Value
+                                  End Sub
+        field.DataBindings.Add(binding)
+        If TypeOf field Is ComboBox Then
+            ' Under Mono an empty value leaves the list's old choice selected, and a choice from the
+            ' list is not written: the choice follows the row, and a new choice is written.
+            Dim combo = CType(field, ComboBox)
+            Dim following As Boolean
+            AddHandler source.CurrentChanged, Sub(sender As Object, e As EventArgs)
+                                                  If source.Position < 0 Then Return
+                                                  Dim value = CType(source.Current, DataRowView)(column)
+                                                  Dim index = combo.Items.IndexOf(value)
+                                                  following = True
+                                                  If index >= 0 OrElse Convert.ToString(value) = "" Then combo.SelectedIndex = index
+                                                  following = False
+                                              End Sub
+            AddHandler combo.SelectedIndexChanged, Sub(sender As Object, e As EventArgs)
+                                                       If Not following AndAlso combo.SelectedIndex >= 0 Then binding.WriteValue()
+                                                   End Sub
+        End If
     End Sub
 
     ''' <summary>A binding navigator over source with its standard items (Nothing: left out) and the given extra buttons.</summary>
