@@ -38,8 +38,8 @@ Public Class clsWorkEmail
 
     ''' <summary>
     ''' Works a mail through the profile's processes. emlFile is the mail as a file (Nothing for a
-    ''' mailbox mail: it is written to a temp file); mailbox (Nothing for a local file) deletes the
-    ''' mail when an applied process says DELETE_MAIL and none failed.
+    ''' mailbox mail: it is written to a temp file once a process applies); mailbox (Nothing for a
+    ''' local file) deletes the mail when an applied process says DELETE_MAIL and none failed.
     ''' </summary>
     Public Sub Work(profile As DataRow, mail As Message, emlFile As String, mailbox As clsEmailIMAP)
         If _database Is Nothing Then
@@ -61,11 +61,6 @@ Public Class clsWorkEmail
         _logger.Info("Working on mail [{0}] {1}", subject, messageId)
 
         Dim body As String = CleanBody(BodyText(mail))
-        If emlFile Is Nothing Then
-            emlFile = Path.Combine(Path.GetTempPath(), "EMLP_" & Guid.NewGuid().ToString("N") & ".eml")
-            ClassCurrent.TEMP_FILES.Add(emlFile)
-            mail.Save(emlFile)
-        End If
         Dim mailName As String = If(subject.Trim() = "", "mail", subject.Trim()) & ".eml"
 
         Dim processes As DataTable = _database.Return_Datatable("SELECT * FROM TBEMLP_POLL_PROCESS WHERE PROFILE_ID = @p0 AND ACTIVE = 1 ORDER BY SEQUENCE", profile("GUID"))
@@ -78,6 +73,11 @@ Public Class clsWorkEmail
                 Continue For
             End If
             Try
+                If emlFile Is Nothing Then
+                    emlFile = Path.Combine(Path.GetTempPath(), "EMLP_" & Guid.NewGuid().ToString("N") & ".eml")
+                    ClassCurrent.TEMP_FILES.Add(emlFile)
+                    mail.Save(emlFile)
+                End If
                 WorkProcess(process, stepRow, mail, emlFile, mailName, body)
                 deleteMail = deleteMail OrElse IsTrue(process("DELETE_MAIL"))
             Catch ex As Exception

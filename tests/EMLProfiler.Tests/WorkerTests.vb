@@ -33,6 +33,7 @@ Public Class WorkerTests
         _db.Execute_non_Query("DELETE FROM TBEMLP_POLL_PROFILES WHERE GUID = @p0", False, _profileId)
         _db.Execute_non_Query("DELETE FROM TBDD_EMAIL_ACCOUNT WHERE GUID = @p0", False, _accountId)
         _db.Execute_non_Query("DELETE FROM TBEMLP_HISTORY WHERE EMAIL_MSGID = @p0", False, MsgId)
+        ClassCurrent.TEMP_FILES.ForEach(AddressOf IO.File.Delete)
         Directory.Delete(_dir, True)
     End Sub
 
