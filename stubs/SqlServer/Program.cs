@@ -9,7 +9,7 @@
 //
 //   SqlServer [--port 1433] [--data <dir>] [--init <DB>=<script.sql>]...
 //
-// --init drops the database's file and runs the T-SQL script (batches split at GO) into a new one
+// --init drops the database's file and runs the T-SQL script (or the scripts of a comma-separated list) (batches split at GO) into a new one
 // before the server listens.
 using System;
 using System.Collections.Generic;
@@ -65,7 +65,7 @@ namespace SqlServerStandIn
             string file = Engine.DbFile(db);
             foreach (var f in new[] { file, file + "-wal", file + "-shm", file + "-journal" })
                 if (File.Exists(f)) File.Delete(f);
-            string script = File.ReadAllText(scriptPath);
+            string script = string.Join("\nGO\n", scriptPath.Split(',').Select(File.ReadAllText));
             using var engine = new Engine(db, "sa", create: true);
             engine.ExecuteSimple("PRAGMA journal_mode=WAL");
             foreach (var batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase))

@@ -2,6 +2,7 @@
 # Starts the SQL Server stand-in in the background: fresh databases DD_ECM and IDB from the
 # schema scripts, data files and server.log in <datadir>, its pid in <datadir>/server.pid.
 # Usage: stubs/SqlServer/start.sh <datadir> [port]   (port 1433 when not given)
+# EMLP_SEED: a further script (or comma-separated scripts) run into DD_ECM after the schema.
 set -e
 here="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 root="$(cd "$here/../.." && pwd)"
@@ -20,7 +21,7 @@ fi
 
 "$here/stop.sh" "$data"
 nohup dotnet "$dll" --port "$port" --data "$data" \
-  --init "DD_ECM=$root/010_EMLProfiler/sql/EMLProfiler.sql" \
+  --init "DD_ECM=$root/010_EMLProfiler/sql/EMLProfiler.sql${EMLP_SEED:+,$EMLP_SEED}" \
   --init "IDB=$root/004_brariRa/sql/IDB.sql" > "$data/server.log" 2>&1 < /dev/null &
 echo $! > "$data/server.pid"
 
