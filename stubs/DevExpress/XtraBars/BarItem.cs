@@ -46,7 +46,7 @@ namespace DevExpress.XtraBars
 
         public BarButtonItem() : base(new ToolStripButton())
         {
-            StripItem.Click += (s, e) => ItemClick?.Invoke(this, new ItemClickEventArgs(this));
+            StripItem.Click += (s, e) => ItemClick?.Invoke(this, new ItemClickEventArgs());
         }
     }
 
@@ -59,11 +59,5 @@ namespace DevExpress.XtraBars
 
     public class ItemClickEventArgs : EventArgs
     {
-        public ItemClickEventArgs(BarItem item)
-        {
-            Item = item;
-        }
-
-        public BarItem Item { get; }
     }
 }
