@@ -543,8 +543,8 @@ Partial Class frmMain
                                 source As BindingSource, column As String)
         If caption IsNot Nothing Then
             parent.Controls.Add(New Label() With {.Text = caption, .AutoSize = True, .Location = New Point(x, y + 3)})
+            x += 120
         End If
-        If caption IsNot Nothing Then x += 120
         field.SetBounds(x, y, width, field.Height)
         parent.Controls.Add(field)
         If source Is Nothing Then Return
