@@ -19,6 +19,12 @@ case "${1:-}" in
     rm -f "$state/service.lock"
     echo "Service log: $bin/Log. Mail to user1@profiler.test is worked into $state/mails."
     exec mono-service --debug -d:"$bin" -l:"$state/service.lock" SERVEMAIL.exe ;;
+  config)
+    bash tests/mail/start.sh >/dev/null
+    EMLP_SEED=002_SERVEMAIL/sql/try-profile.sql bash stubs/SqlServer/start.sh "$state/sql"
+    run 003_CONFIGAPP CONFIGAPP
+    mkdir -p "$state/tmp"
+    exec env TMPDIR="$state/tmp" xvfb-run -a -s "-screen 0 1280x900x24" mono "$bin/CONFIGAPP.exe" ;;
   brariRa)
     bash stubs/SqlServer/start.sh "$state/sql"
     run 004_brariRa brariRa
