@@ -70,6 +70,10 @@ Public Class MyServiceTests
             Using oSmtp As New SmtpClient("127.0.0.1", 587) With {.EnableSsl = True, .Credentials = New Net.NetworkCredential("serv2@profiler.test", "serv2pw")}
                 oSmtp.Send("serv2@profiler.test", "serv1@profiler.test", oSubject, "Please find the invoice attached.")
             End Using
+            Dim oDelivered = Now.AddSeconds(30)
+            While Not New SelviRex.Modules.Messaging.Email(oLogConfig).FetchIMAPMessages("127.0.0.1", 993, "serv1@profiler.test", "serv1pw", "INBOX").Any(Function(m) m.Subject = oSubject) AndAlso Now < oDelivered
+                Threading.Thread.Sleep(250)
+            End While
             Settings()("EmailAccountID") = oAccount
             Dim oLog = RunService(ConString, Function() CInt(Scalar("SELECT COUNT(*) FROM TBEMLP_HISTORY WHERE EMAIL_SUBJECT = @p0", oSubject)) = 1)
 
