@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports Independentsoft.Email.Mime
+Imports SelviRex.Modules.Language
 Imports SelviRex.Modules.Logging
 
 ''' <summary>
@@ -11,6 +12,8 @@ Imports SelviRex.Modules.Logging
 ''' a process that fails saves the mail into its error path.
 ''' </summary>
 Public Class clsWorkEmail
+    ' The longest name a saved mail or attachment gets: it fits a file name on Windows and Linux.
+    Private Const MaxNameLength As Integer = 80
     Private ReadOnly _logConfig As LogConfig
     Private ReadOnly _logger As Logger
     Private ReadOnly _conString As String
@@ -61,7 +64,7 @@ Public Class clsWorkEmail
         _logger.Info("Working on mail [{0}] {1}", subject, messageId)
 
         Dim body As String = CleanBody(BodyText(mail))
-        Dim mailName As String = If(subject.Trim() = "", "mail", subject.Trim()) & ".eml"
+        Dim mailName As String = CleanFileName(subject & ".eml", "mail.eml")
 
         Dim processes As DataTable = _database.Return_Datatable("SELECT * FROM TBEMLP_POLL_PROCESS WHERE PROFILE_ID = @p0 AND ACTIVE = 1 ORDER BY SEQUENCE", profile("GUID"))
         If processes Is Nothing Then Exit Sub
@@ -108,7 +111,7 @@ Public Class clsWorkEmail
         If processName = "Attachment Sniffer" OrElse processName = "ZugFeRD-Parser" Then
             Directory.CreateDirectory(tempPath)
             For Each attachment As Attachment In mail.GetAttachments()
-                Dim target As String = _files.GetVersionedFilename(_files.GetCleanPath(Path.Combine(tempPath, attachment.GetFileName())))
+                Dim target As String = _files.GetVersionedFilename(_files.GetCleanPath(Path.Combine(tempPath, CleanFileName(attachment.GetFileName(), "attachment"))))
                 attachment.Save(target)
                 saved.Add(target)
             Next
@@ -192,6 +195,20 @@ Public Class clsWorkEmail
             If plain Is Nothing Then plain = part.Body
         Next
         Return If(plain, "")
+    End Function
+
+    ''' <summary>
+    ''' The name cleaned as Utils.RemoveInvalidCharacters cleans it, so that it stays one file inside
+    ''' the folder it is joined to; the fallback when nothing is left of it; shortened to
+    ''' MaxNameLength characters with its extension kept.
+    ''' </summary>
+    Private Shared Function CleanFileName(name As String, fallback As String) As String
+        name = Utils.RemoveInvalidCharacters(If(name, ""))
+        If Path.GetFileNameWithoutExtension(name).Trim("."c, " "c) = "" Then name = fallback
+        Dim extension As String = Path.GetExtension(name)
+        If extension.Length >= MaxNameLength Then extension = ""
+        If name.Length > MaxNameLength Then name = name.Substring(0, MaxNameLength - extension.Length).TrimEnd() & extension
+        Return name
     End Function
 
     Private Function CopyInto(file As String, folder As String, name As String) As String

@@ -116,6 +116,23 @@ Public Class WorkerTests
     End Sub
 
     <Fact>
+    Public Sub Worker_saves_a_mail_and_an_attachment_whose_names_are_no_file_names()
+        AddProcess("Save", "")
+        AddProcess("Attachment Sniffer", "")
+        Dim file As String = Path.Combine(_dir, "names.eml")
+        IO.File.WriteAllText(file, String.Join(vbCrLf,
+            "From: sender@profiler.test", "Subject: Rechnung 12/2026", "Message-ID: " & MsgId, "Date: Tue, 01 Jul 2025 10:00:00 +0000",
+            "MIME-Version: 1.0", "Content-Type: multipart/mixed; boundary=""b1""", "",
+            "--b1", "Content-Type: text/plain", "", "Hello",
+            "--b1", "Content-Type: application/octet-stream", "Content-Disposition: attachment", "", "data", "--b1--", ""))
+
+        Run(file)
+        Assert.Equal(2, History().Rows.Count)
+        Assert.Equal({"Rechnung 122026.eml"}, Files("Save", "temp"))
+        Assert.Equal({"attachment"}, Files("Attachment Sniffer", "temp"))
+    End Sub
+
+    <Fact>
     Public Sub Worker_imports_into_windream_with_the_indexing_steps()
         Dim conf As String = Path.Combine(_dir, "windream.conf")
         IO.File.WriteAllLines(conf, {"Root=store", "Email=From;Process;Body text"})
