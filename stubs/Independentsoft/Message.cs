@@ -45,6 +45,15 @@ namespace Independentsoft.Email.Mime
 
             foreach (MimeEntity entity in mime.BodyParts)
             {
+                // An attached message is an attachment: the message as written, under the part's name.
+                if (entity is MessagePart attached)
+                {
+                    MemoryStream message = new MemoryStream();
+                    attached.Message?.WriteTo(message);
+                    string name = attached.ContentDisposition?.FileName ?? attached.ContentType.Name ?? "attachment.eml";
+                    bodyParts.Add(new BodyPart(new Attachment(name, message.ToArray(), new ContentType("message", "rfc822"))));
+                    continue;
+                }
                 MimePart part = entity as MimePart;
                 if (part == null)
                 {

@@ -73,13 +73,16 @@ namespace S22.Imap
             if (mime.MessageId != null) mail.Headers.Add("Message-ID", "<" + mime.MessageId + ">");
             if (mime.HtmlBody != null) { mail.Body = mime.HtmlBody; mail.IsBodyHtml = true; }
             else mail.Body = mime.TextBody ?? "";
-            foreach (var part in mime.Attachments.OfType<MimePart>())
+            // An attached message is an attachment too: the message as written, under the part's name.
+            foreach (var entity in mime.BodyParts.Where(e => e.IsAttachment || e is MessagePart))
             {
                 var data = new MemoryStream();
-                part.Content.DecodeTo(data);
+                if (entity is MimePart part) part.Content.DecodeTo(data);
+                else if (entity is MessagePart attached) attached.Message?.WriteTo(data);
+                else continue;
                 data.Position = 0;
-                var attachment = new Attachment(data, part.FileName ?? "attachment", part.ContentType.MimeType);
-                mail.Attachments.Add(attachment);
+                var name = entity.ContentDisposition?.FileName ?? entity.ContentType.Name ?? (entity is MessagePart ? "attachment.eml" : "attachment");
+                mail.Attachments.Add(new Attachment(data, name, entity.ContentType.MimeType));
             }
             return mail;
         }

@@ -65,6 +65,47 @@ namespace Independentsoft.Tests
         }
 
         [Fact]
+        public void MessageFileGivesAnAttachedMessageAsAnAttachment()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "isoft-test-" + Guid.NewGuid().ToString("N") + ".eml");
+            File.WriteAllText(file, string.Join("\r\n",
+                "From: ann@profiler.test",
+                "Subject: Fwd: Original",
+                "MIME-Version: 1.0",
+                "Content-Type: multipart/mixed; boundary=\"b1\"",
+                "",
+                "--b1",
+                "Content-Type: message/rfc822; name=\"original.eml\"",
+                "Content-Disposition: attachment; filename=\"original.eml\"",
+                "",
+                "From: bob@profiler.test",
+                "Subject: Original",
+                "",
+                "First text",
+                "--b1--",
+                ""));
+            try
+            {
+                Attachment attachment = Assert.Single(new Message(file).GetAttachments());
+                Assert.Equal("original.eml", attachment.GetFileName());
+                Assert.Equal("Original", new Message(attachment.Data).Subject);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void BodyPartCollectionAddOfItselfCopiesItsPartsOnce()
+        {
+            BodyPartCollection parts = new BodyPartCollection();
+            parts.Add(new BodyPart());
+            parts.Add(parts);
+            Assert.Equal(2, parts.Count);
+        }
+
+        [Fact]
         public void ContentTypeParsesQuotedValuesAndFormats()
         {
             ContentType type = new ContentType("text/plain; charset=\"utf-8\"; name=\"a;b.txt\"");

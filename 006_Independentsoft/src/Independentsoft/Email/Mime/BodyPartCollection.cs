@@ -63,10 +63,10 @@ namespace Independentsoft.Email.Mime
 		/// <param name="collection">The collection which elements should be added to the end of BodyPartCollection collection.</param>
 		public void Add(BodyPartCollection collection)
 		{
-			// Reads through the indexer, so passing this same collection only copies the parts
-			// present at the start; Count is reread on each pass, but each part is added once and
-			// the loop stops when it reaches the appended copies.
-			for (int i = 0; i < collection.Count; i++)
+			// The count is read once, so passing this same collection copies the parts present at
+			// the start once.
+			int count = collection.Count;
+			for (int i = 0; i < count; i++)
 			{
 				list.Add(collection[i]);
 			}
