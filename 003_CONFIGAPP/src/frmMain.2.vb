@@ -224,7 +224,7 @@ Partial Public Class frmMain
             If chkbxUserAut.Checked Then
                 Connection = "Data Source=" + txtServer.Text + ";Trusted_Connection=True;"
             Else
-                Connection = "Server=" + txtServer.Text + ";User Id=" + txtUser.Text + ";Password=" + txtPasswort.Text + ";"
+                Connection = Sb.ConnectionString
             End If
 
             ' No database is named here, so sp_databases lists every database this login can see
@@ -267,7 +267,7 @@ Partial Public Class frmMain
                 ' Name identifies this client in SQL Server session lists.
                 Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";Trusted_Connection=True;Application Name=EMLProfiler_Client"
             Else
-                Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + txtPasswort.Text + ";Application Name=EMLProfiler_Client"
+                Connection = New SqlConnectionStringBuilder With {.DataSource = txtServer.Text, .InitialCatalog = cmbDatenbank.Text, .UserID = txtUser.Text, .Password = txtPasswort.Text, .ApplicationName = "EMLProfiler_Client"}.ConnectionString
             End If
 
             Dim MainConnection As New SqlConnection(Connection)
@@ -307,6 +307,7 @@ Partial Public Class frmMain
                 End If
 
             End If
+            MainConnection.Close()
         Catch ex As Exception
             Me.Cursor = Cursors.Default
             MsgBox("Error in Connectionbuild: " & vbNewLine & ex.Message, MsgBoxStyle.Exclamation)
@@ -344,17 +345,17 @@ Partial Public Class frmMain
             For Each filename As String In ClassCurrent.TEMP_FILES
                 System.IO.File.Delete(filename)
             Next
-            'delete all files in temp path
-            Try
-                Dim di As New IO.DirectoryInfo(IO.Path.GetTempPath())
-                Dim aryFi As IO.FileInfo() = di.GetFiles()
-                Dim fi As IO.FileInfo
-                For Each fi In aryFi
+            'delete the mails that the workers left in the temp path
+            Dim di As New IO.DirectoryInfo(IO.Path.GetTempPath())
+            Dim aryFi As IO.FileInfo() = di.GetFiles("EMLP_*.eml")
+            Dim fi As IO.FileInfo
+            For Each fi In aryFi
+                Try
                     fi.Delete()
-                Next fi
-            Catch ex As Exception
-                If MyLogger.Debug Then Logger.Warn($"Could not delete the tempfile: {ex.Message}")
-            End Try
+                Catch ex As Exception
+                    If MyLogger.Debug Then Logger.Warn($"Could not delete the tempfile: {ex.Message}")
+                End Try
+            Next fi
         Catch Ex As Exception
         End Try
     End Sub

@@ -94,10 +94,11 @@ Partial Public Class frmMain
                 Try
                     Dim stb As String = "SELECT * FROM TBDD_FUNCTION_REGEX WHERE UPPER(FUNCTION_NAME) IN (UPPER('EMAIL_PROFILER - RemoveHTMLText'),UPPER('EMAIL_PROFILER - RemoveHTMLText1'))"
                     Dim dt As DataTable = DirectCast(_database.Return_Datatable(stb), DataTable)
-                    ' Rows(0) fills Regex1 and Rows(1) fills Regex2. With fewer than two matching
-                    ' rows, Rows(1) throws and the Catch below reports it.
-                    txtRegex1.Text = CStr(dt.Rows(0)("REGEX"))
-                    txtRegex2.Text = CStr(dt.Rows(1)("REGEX"))
+                    ' Sorted by name, RemoveHTMLText fills Regex1 and RemoveHTMLText1 fills Regex2. With
+                    ' fewer than two matching rows, the second row throws and the Catch below reports it.
+                    dt.DefaultView.Sort = "FUNCTION_NAME"
+                    txtRegex1.Text = CStr(dt.DefaultView(0)("REGEX"))
+                    txtRegex2.Text = CStr(dt.DefaultView(1)("REGEX"))
 
                     txthtmlEmail.BackColor = Color.Wheat
                 Catch ex As Exception
@@ -267,8 +268,12 @@ Partial Public Class frmMain
             ' The text box holds the encrypted password; it is decrypted only for this send.
             Dim pw As String = _Encryption.DecryptData(EMAIL_PWTextBox.Text)
 
-            ' PORTTextBox must hold an integer, since CInt throws on anything else.
-            If _limilab.NewSMTPEmail(txtTestmail.Text, "Testmail", "This is the body (text will be replaced within profile)", EMAIL_FROMTextBox.Text, EMAIL_SMTPTextBox.Text, CInt(PORTTextBox.Text), EMAIL_USERTextBox.Text, pw, AUTH_TYPEComboBox.Text, "frmMain-Test", "", "", True) = True Then
+            Dim port As Integer
+            If Not Integer.TryParse(PORTTextBox.Text, port) Then
+                MsgBox("The port must be a number.", MsgBoxStyle.Exclamation)
+                Exit Sub
+            End If
+            If _limilab.NewSMTPEmail(txtTestmail.Text, "Testmail", "This is the body (text will be replaced within profile)", EMAIL_FROMTextBox.Text, EMAIL_SMTPTextBox.Text, port, EMAIL_USERTextBox.Text, pw, AUTH_TYPEComboBox.Text, "frmMain-Test", "", "", True) = True Then
                 MsgBox("Email was send successfully.", MsgBoxStyle.Information)
             Else
                 MsgBox("Could not send the testmail. Please check the log.", MsgBoxStyle.Exclamation)

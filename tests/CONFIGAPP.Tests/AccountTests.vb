@@ -37,6 +37,10 @@ Public Class AccountTests
                 Pump(500)
                 Dim count = Regex.Match(Boxes.Last(), "^IMAP-Folder contained \[(\d+)\] unseen Objects!$")
                 Assert.True(count.Success AndAlso CInt(count.Groups(1).Value) >= 1, Boxes.Last())
+
+                form.PORTTextBox.Text = ""
+                Handle(form, "btnsendtestmail_Click")
+                Assert.Equal("The port must be a number.", Boxes.Last())
             End Using
         Finally
             Sql("DELETE FROM TBDD_EMAIL_ACCOUNT WHERE NAME = @p0", name)

@@ -19,7 +19,7 @@ Public Class ConnectionTests
             Boxes.Clear()
             Handle(form, "BtnConnect_Click_1")
             Assert.Equal({"Die Verbindung wurde erfolgreich aufgebaut!" & vbNewLine & "Möchten Sie diese Verbindung nun in der Anwendung speichern?"}, Boxes)
-            Assert.Equal($"Server=127.0.0.1,{Port};Database=DD_ECM;User Id=sa;Password=sa;Application Name=EMLProfiler_Client", Global.CONFIG_APP.My.MySettings.Default.MyConnectionString)
+            Assert.Equal($"Data Source=127.0.0.1,{Port};Initial Catalog=DD_ECM;User ID=sa;Password=sa;Application Name=EMLProfiler_Client", Global.CONFIG_APP.My.MySettings.Default.MyConnectionString)
         End Using
     End Sub
 

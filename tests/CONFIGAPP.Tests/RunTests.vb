@@ -12,8 +12,9 @@ Public Class RunTests
         Dim account = NewAccount("cfg2")
         Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), subject)).FullName
         Dim profile = NewProfile(account, folder, deleteMail:=True)
-        Dim leftOver = Path.Combine(Path.GetTempPath(), "left.tmp")
+        Dim leftOver = Path.Combine(Path.GetTempPath(), "EMLP_left.eml"), otherProgram = Path.Combine(Path.GetTempPath(), "other program.tmp")
         File.WriteAllText(leftOver, "")
+        File.WriteAllText(otherProgram, "")
         Try
             Using form = Open()
                 SelectRow(form.TBEMLP_POLL_PROFILESBindingSource, profile)
@@ -27,8 +28,10 @@ Public Class RunTests
                 Assert.Equal("ProcessManager", CStr(Sql("SELECT WORK_PROCESS FROM TBEMLP_HISTORY WHERE EMAIL_SUBJECT = @p0", subject).Rows(0)(0)))
                 Assert.Single(Directory.GetFiles(folder))
                 Assert.False(File.Exists(leftOver))
+                Assert.True(File.Exists(otherProgram))
             End Using
         Finally
+            File.Delete(otherProgram)
             Sql("DELETE FROM TBEMLP_HISTORY WHERE EMAIL_SUBJECT = @p0", subject)
             Remove(profile, account)
             Directory.Delete(folder, True)
