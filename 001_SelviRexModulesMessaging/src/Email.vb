@@ -411,6 +411,7 @@ Public Class Email
                 _logger.Debug("Now Sending mail...")
 
                 myClient.Send(myMesssage)
+                myMesssage.Dispose()
 
                 _logger.Debug("Mail has been sent!")
                 _logger.Info("Message to " & oMailReceipiant & " has been send.")
@@ -525,9 +526,9 @@ Public Class Email
                             If attment.ToLower.EndsWith("pdf") Then
                                 Attachment.ContentType = New Mime.ContentType("application", "pdf")
                             ElseIf attment.ToLower.EndsWith("jpg") Then
-                                Attachment.ContentType = New Mime.ContentType("application", "jpg")
+                                Attachment.ContentType = New Mime.ContentType("image", "jpeg")
                             ElseIf attment.ToLower.EndsWith("docx") Then
-                                Attachment.ContentType = New Mime.ContentType("application", "MS-word")
+                                Attachment.ContentType = New Mime.ContentType("application", "vnd.openxmlformats-officedocument.wordprocessingml.document")
                             End If
                             myMessage.BodyParts.Add(Attachment)
                         Else
@@ -549,7 +550,6 @@ Public Class Email
                     Catch ex As Exception
                         _logger.Warn("clsEmail.Client.Connect1: " & ex.Message)
                         _logger.Debug("Error in ClientConnect - but still trying to send")
-                        Err_Occured = True
                     End Try
 
                     _logger.Debug("Connected to Client!")
@@ -570,7 +570,8 @@ Public Class Email
                     End If
 
                     Try
-                        myClient.Connect()
+                        ' The STARTTLS session above is kept; the other types connect again, now with their SSL setting.
+                        If AUTH_TYPE <> "TLS" Then myClient.Connect()
                     Catch ex As Exception
                         _logger.Warn("clsEmail.Client.Connect: " & ex.Message)
                         Me.Err_Message = "clsEmail.Client.Connect: " & ex.Message
@@ -612,10 +613,6 @@ Public Class Email
                         myClient.Send(myMessage)
                         _logger.Info("Message to " & oMailTo & " has been send.")
                         Me._msg_Send = True
-                        ' The flag is reset on each successful send. The return value therefore
-                        ' reports only whether the last recipient's attempt ended in an error, and
-                        ' earlier failures show up only in the log.
-                        Err_Occured = False
                     Catch ex As Exception
                         _logger.Warn("clsEmail.Client.Send: " & ex.Message)
                         Me.Err_Message = ex.Message

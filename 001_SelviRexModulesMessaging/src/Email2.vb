@@ -200,11 +200,13 @@ Public Class Email2
             Return ReturnMails
 
         Catch ex As Exception
+            DisableExcessiveLogging = False
             Logger.Warn("Fetching messages for folder [{0}] failed!", pFolder)
             Logger.Error(ex)
         End Try
 
-        Return New List(Of IMail)
+        ' The mails fetched before a failure are now seen on the server, so they are returned too.
+        Return ReturnMails
     End Function
 
     Public Function Get_IMAPMessage(pClient As IMAP, pMessageId As String, Optional pFolder As String = "Inbox") As IMail
@@ -243,6 +245,7 @@ Public Class Email2
             Return ReturnMail
 
         Catch ex As Exception
+            DisableExcessiveLogging = False
             Logger.Warn("Fetching message with MessageID [{0}] failed!", pMessageId)
             Logger.Error(ex)
         End Try
