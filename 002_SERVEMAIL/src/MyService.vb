@@ -38,7 +38,7 @@ Public Class MyService
                 ' Any failure while cleaning up old logs is swallowed here, so startup continues
                 ' without it.
                 Dim LogDirectory As New System.IO.DirectoryInfo(MyLogger.LogDirectory)
-                Dim files As System.IO.FileInfo() = LogDirectory.GetFiles
+                Dim files As System.IO.FileInfo() = LogDirectory.GetFiles.OrderBy(Function(f) f.CreationTime).ToArray()
 
                 For Each file As System.IO.FileInfo In files
                     ' .Days counts whole days only, so "> 29" means at least 30 full days old. For
