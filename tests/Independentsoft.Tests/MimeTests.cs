@@ -125,8 +125,15 @@ namespace Independentsoft.Tests
             Assert.Equal(ContentDispositionType.Attachment, disposition.Type);
             Assert.Equal("a;b.txt", disposition.Parameters["filename"].Value);
             Assert.Equal("12", disposition.Parameters["size"].Value);
-            Assert.Equal("attachment; filename=a;b.txt; size=12", disposition.ToString());
+            Assert.Equal("attachment; filename=\"a;b.txt\"; size=12", disposition.ToString());
             Assert.Equal("inline", new ContentDisposition().ToString());
+        }
+
+        [Fact]
+        public void ParameterValuesWithSpacesOrSeparatorsAreWrittenQuoted()
+        {
+            Assert.Equal("attachment; filename=\"Q1 Report.pdf\"", new ContentDisposition("attachment; filename=\"Q1 Report.pdf\"").ToString());
+            Assert.Equal("application/pdf; name=\"a;b.pdf\"", new ContentType("application/pdf; name=\"a;b.pdf\"").ToString());
         }
 
         [Fact]
@@ -134,6 +141,22 @@ namespace Independentsoft.Tests
         {
             Assert.Equal("\"Ann Example\" <ann@profiler.test>", new Mailbox("ann@profiler.test", "Ann Example").ToString());
             Assert.Equal("<ann@profiler.test>", new Mailbox("ann@profiler.test", null).ToString());
+        }
+
+        [Fact]
+        public void EnvelopeAddressWithoutMailboxOrHostGivesNoMailbox()
+        {
+            Assert.Empty(Envelope.ParseMailboxList("NIL NIL \"undisclosed-recipients\" NIL"));
+            Assert.Empty(Envelope.ParseMailboxList("NIL NIL NIL NIL"));
+            Mailbox ann = Assert.Single(Envelope.ParseMailboxList("\"Ann\" NIL \"ann\" \"profiler.test\""));
+            Assert.Equal("ann@profiler.test", ann.EmailAddress);
+        }
+
+        [Fact]
+        public void FolderNameWithSpaceBetweenNonAsciiRunsEncodes()
+        {
+            Assert.Equal("Caf&AOk- &ANY-kologie", Folder.EncodeMailboxName("Café Ökologie"));
+            Assert.Equal("Café Ökologie", Folder.DecodeMailboxName("Caf&AOk- &ANY-kologie"));
         }
 
         [Fact]
@@ -148,11 +171,10 @@ namespace Independentsoft.Tests
             SearchCriteria criteria = new SearchCriteria();
             criteria.From = "ann@profiler.test";
             criteria.Add(LogicalOperator.Or);
-            criteria.Subject = "Report";
+            criteria.Add("(FLAGGED UNSEEN)");
+            criteria.Subject = "Quarterly \"Q1\" report";
             criteria.Since = new DateTime(2024, 3, 5);
-            criteria.Unseen = true;
-            criteria.Add("(FLAGGED)");
-            Assert.Equal("(FLAGGED) FROM ann@profiler.test OR SUBJECT Report SINCE 05-Mar-2024 UNSEEN",
+            Assert.Equal("FROM \"ann@profiler.test\" OR (FLAGGED UNSEEN) SUBJECT \"Quarterly \\\"Q1\\\" report\" SINCE 05-Mar-2024",
                 Regex.Replace(criteria.ToString(), " +", " "));
 
             Assert.Throws<ArgumentException>(() => criteria.Subject = "a\r\nDELETE x");

@@ -116,15 +116,12 @@ namespace Independentsoft.Email.Imap
 
 			string addressString = null;
 			Mailbox address2 = null;
+			// Without both a mailbox name and a host, as in a group marker, there is no address.
 			if (mailboxName != null && host != null)
 			{
 				addressString = mailboxName + "@" + host;
 				address2 = new Mailbox(addressString, displayName);
 				
-			}
-			else if (inputString != null)
-			{
-				address2 = new Mailbox(inputString);
 			}
 
 			IList<Mailbox> mailboxes = new List<Mailbox>();

@@ -111,8 +111,8 @@ namespace Independentsoft.Email.Imap
 					int firstIndex = j;
 					
 					// Extends the run so that adjacent non-ASCII characters share one encoded
-					// block.
-					while (j + 1 < inputString.Length && (inputString[j + 1] <= ' ' || inputString[j + 1] >= (char)127))
+					// block. A space ends the run and is copied as it is.
+					while (j + 1 < inputString.Length && (inputString[j + 1] < ' ' || inputString[j + 1] >= (char)127))
 					{
 						j++;
 					}

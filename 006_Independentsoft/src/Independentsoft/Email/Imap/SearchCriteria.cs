@@ -56,8 +56,8 @@ namespace Independentsoft.Email.Imap
 		}
 
 		/// <summary>
-		/// Values are pasted into the command unquoted. A CR, LF or NUL in a value would end or
-		/// break the command line, so those values are rejected before anything is stored or added.
+		/// A CR, LF or NUL in a value would end or break the command line, so those values are
+		/// rejected before anything is stored or added.
 		/// </summary>
 		private static void CheckValue(string value)
 		{
@@ -67,18 +67,20 @@ namespace Independentsoft.Email.Imap
 			}
 		}
 
+		/// <summary>
+		/// Gives the value as a quoted string, so that a value with spaces stays one argument.
+		/// </summary>
+		private static string Quote(string value)
+		{
+			return "\"" + value.Replace("\\", "\\\\").Replace("\"", "\\\"") + "\"";
+		}
+
+        /// <summary>
+        /// Appends the key, a parenthesised group too, after everything collected so far.
+        /// </summary>
         public void Add(string searchKey)
         {
-            if (searchKey.StartsWith("("))
-            {
-                // A key starting with "(" is put in front of everything collected so far, not
-                // appended, so a parenthesised group moves to the head of the string.
-                criteria = searchKey + " " + criteria + " ";
-            }
-            else
-            {
-                criteria += searchKey + " ";
-            }
+            criteria += searchKey + " ";
         }
 
         public void Add(LogicalOperator logicalOperator)
@@ -170,7 +172,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					bcc = value;
-					Add("BCC " + value + " ");
+					Add("BCC " + Quote(value) + " ");
 				}
 			}
 		}
@@ -204,7 +206,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					body = value;
-					Add("BODY " + value + " ");
+					Add("BODY " + Quote(value) + " ");
 				}
 			}
 		}
@@ -222,7 +224,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					cc = value;
-					Add("CC " + value + " ");
+					Add("CC " + Quote(value) + " ");
 				}
 			}
 		}
@@ -291,7 +293,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					from = value;
-					Add("FROM " + value + " ");
+					Add("FROM " + Quote(value) + " ");
 				}
 			}
 		}
@@ -512,7 +514,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					subject = value;
-					Add("SUBJECT " + value + " ");
+					Add("SUBJECT " + Quote(value) + " ");
 				}
 			}
 		}
@@ -530,7 +532,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					text = value;
-					Add("TEXT " + value + " ");
+					Add("TEXT " + Quote(value) + " ");
 				}
 			}
 		}
@@ -548,7 +550,7 @@ namespace Independentsoft.Email.Imap
 				{
 					CheckValue(value);
 					to = value;
-					Add("TO " + value + " ");
+					Add("TO " + Quote(value) + " ");
 				}
 			}
 		}

@@ -137,9 +137,9 @@ namespace Independentsoft.Email.Mime
 						content[1] = EmailConst.SemiColon + EmailConst.Space;
 						content[2] = parameters[i].Name;
 						content[3] = EmailConst.Sign;
-						// Values are written without quotes, so a value holding a semicolon will
-						// be split when read back.
-						content[4] = parameters[i].Value;
+						// A value holding a space or a separator is quoted, so it reads back whole.
+						string value = parameters[i].Value;
+						content[4] = value.IndexOfAny(" ()<>@,;:\\\"/[]?=".ToCharArray()) > -1 ? EmailConst.Quotation + value + EmailConst.Quotation : value;
 
                         typeString = string.Concat(content);
 					}

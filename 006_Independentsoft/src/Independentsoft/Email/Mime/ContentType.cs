@@ -187,7 +187,9 @@ namespace Independentsoft.Email.Mime
 						contentArray[1] = EmailConst.SemiColon + EmailConst.Space;
 						contentArray[2] = parameters[i].Name;
 						contentArray[3] = EmailConst.Sign;
-						contentArray[4] = parameters[i].Value;
+						// A value holding a space or a separator is quoted, so it reads back whole.
+						string value = parameters[i].Value;
+						contentArray[4] = value.IndexOfAny(" ()<>@,;:\\\"/[]?=".ToCharArray()) > -1 ? EmailConst.Quotation + value + EmailConst.Quotation : value;
 
                         content = string.Concat(contentArray);
 					}

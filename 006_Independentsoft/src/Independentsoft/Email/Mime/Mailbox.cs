@@ -33,28 +33,22 @@ namespace Independentsoft.Email.Mime
 				return;
 			}
 			value = value.Trim();
-			// The marker from the resource table becomes "@" before the positions below are found.
+			// The marker from the resource table becomes "@".
 			value = value.Replace(ResourceStringLoader.LookupString(16988), "@");
 			int num = value.LastIndexOf('<');
 			int num2 = value.LastIndexOf('>');
-			int num3 = value.LastIndexOf('@');
 			string text = null;
 			string text2 = null;
 			// "Name <addr>" form: text before the last '<' is the name and text inside the
-			// brackets is the address.
+			// brackets is the address. Without brackets the whole value is the address.
 			if (num > -1 && num2 > num)
 			{
 				text2 = value.Substring(0, num);
 				text = value.Substring(num + 1, num2 - num - 1);
 			}
-			else if (num3 == -1)
-			{
-				text = value;
-			}
 			else
 			{
-				text2 = value.Substring(0, num3);
-				text = value.Substring(num3 + 1);
+				text = value;
 			}
 			if (text2 != null)
 			{
