@@ -955,10 +955,9 @@ internal class MimeUtilities
 					int first = line[j + 1];
 					int second = line[j + 2];
 
-					// The pair is attempted only when these digit and range tests pass. A pair
-					// that byte.Parse rejects adds no output byte, but its two characters are
-					// still skipped.
-					if((first > 47 && first < 58) || (first > 64 && first < 71 && second > 47 && second < 58) || (second > 64 && second < 71))
+					// The pair is decoded only when both characters are hex digits (0-9, A-F);
+					// otherwise only the marker is dropped.
+					if(((first > 47 && first < 58) || (first > 64 && first < 71)) && ((second > 47 && second < 58) || (second > 64 && second < 71)))
 					{
 						string hex = Convert.ToString((char)first) + char.ToString((char)second);
 
@@ -1377,7 +1376,7 @@ internal class MimeUtilities
 
 		for(int i = 0; i < data.Length - 1; i++)
 		{
-			if(data[i] == 13 || data[i + 1] == 10)
+			if(data[i] == 13 && data[i + 1] == 10)
 			{
 				i++;
 				continue;
@@ -1386,7 +1385,7 @@ internal class MimeUtilities
 			stream.WriteByte(data[i]);
 		}
 
-		if(data.Length > 1 && data[data.Length - 2] != 13 && data[data.Length - 1] != 10)
+		if(data.Length > 1 && (data[data.Length - 2] != 13 || data[data.Length - 1] != 10))
 		{
 			stream.WriteByte(data[data.Length - 1]);
 		}
@@ -1444,9 +1443,9 @@ internal class MimeUtilities
 				throw new FormatException(ResourceStringLoader.LookupString(20206));
 			}
 
-			// The zone is the text after the last separator, and the date part ends one character
-			// before that separator.
-			string dateText = text.Substring(0, zoneIndex - 1);
+			// The zone is the text after the last separator, and the date part ends at that
+			// separator.
+			string dateText = text.Substring(0, zoneIndex);
 			string zone = text.Substring(zoneIndex + 1);
 
 			date = Convert.ToDateTime(dateText);
@@ -1468,8 +1467,8 @@ internal class MimeUtilities
 			}
 
 			// For a numeric zone, characters 1-2 are hours and 3-4 are minutes. Both are added
-			// with the sign taken from the first character. For example, a sign of +1 with 0130
-			// adds 1 hour and 30 minutes.
+			// with the sign opposite to the first character, as for named zones. For example,
+			// +0130 subtracts 1 hour and 30 minutes.
 			if(Regex.IsMatch(zone, ResourceStringLoader.LookupString(20258)))
 			{
 				int sign = 0;
@@ -1478,11 +1477,11 @@ internal class MimeUtilities
 
 				if(zone.Substring(0, 1) == ResourceStringLoader.LookupString(18081))
 				{
-					sign = 1;
+					sign = -1;
 				}
 				else if(zone.Substring(0, 1) == ResourceStringLoader.LookupString(20173))
 				{
-					sign = -1;
+					sign = 1;
 				}
 				else
 				{
