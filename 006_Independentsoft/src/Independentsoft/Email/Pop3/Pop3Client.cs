@@ -242,20 +242,19 @@ namespace Independentsoft.Email.Pop3
 
             ASCIIEncoding ascii = new ASCIIEncoding();
 
-            byte[] returnBytes = ascii.GetBytes(username);
+            // Name and password go in one blob, each after a NUL.
+            byte[] returnBytes = ascii.GetBytes("\0" + username + "\0" + password);
 
             String encodedString = Convert.ToBase64String(returnBytes, 0, returnBytes.Length);
-
-            SendData(encodedString + Constants.CRLF);
-
-            line = ReadLine();
-
-            returnBytes = ascii.GetBytes(password);
-            encodedString = Convert.ToBase64String(returnBytes, 0, returnBytes.Length);
 
             SendData(encodedString + Constants.CRLF, true);
 
             line = ReadLine();
+
+            if (line.StartsWith(ResourceStringLoader.LookupString(18665)))
+            {
+                throw new Pop3Exception(line.Substring(5));
+            }
         }
 
         private void LoginLogin(String username, String password)
@@ -267,6 +266,25 @@ namespace Independentsoft.Email.Pop3
             if (line.StartsWith(ResourceStringLoader.LookupString(18665)))
             {
                 throw new Pop3Exception(line.Substring(4));
+            }
+
+            // The server then asks for the name and the password, each sent in base64.
+            SendData(Convert.ToBase64String(Encoding.ASCII.GetBytes(username)) + Constants.CRLF);
+
+            line = ReadLine();
+
+            if (line.StartsWith(ResourceStringLoader.LookupString(18665)))
+            {
+                throw new Pop3Exception(line.Substring(5));
+            }
+
+            SendData(Convert.ToBase64String(Encoding.ASCII.GetBytes(password)) + Constants.CRLF, true);
+
+            line = ReadLine();
+
+            if (line.StartsWith(ResourceStringLoader.LookupString(18665)))
+            {
+                throw new Pop3Exception(line.Substring(5));
             }
         }
 
@@ -432,6 +450,12 @@ namespace Independentsoft.Email.Pop3
                 while (true)
                 {
                     amountRead = stream.Read(buffer, 0, buffer.Length);
+
+                    if (amountRead == 0)
+                    {
+                        throw new Pop3Exception("Connection is closed");
+                    }
+
                     memoryStream.Write(buffer, 0, amountRead);
 
                     data = System.Text.Encoding.Default.GetString(buffer, 0, amountRead);
@@ -454,7 +478,11 @@ namespace Independentsoft.Email.Pop3
                     lastData = data;
                 }
 
-                bytes = memoryStream.ToArray();
+                // The status line before the message and the closing ".\r\n" after it are left out.
+                byte[] reply = memoryStream.ToArray();
+                int start = Array.IndexOf(reply, (byte)10) + 1;
+                bytes = new byte[reply.Length - start - 3];
+                Array.Copy(reply, start, bytes, 0, bytes.Length);
             }
             
             return bytes;
@@ -628,6 +656,11 @@ namespace Independentsoft.Email.Pop3
 
             string line = ReadLine();
 
+            if (line.StartsWith(ResourceStringLoader.LookupString(18665)))
+            {
+                throw new Pop3Exception(line.Substring(5));
+            }
+
             string data = line;
 
             while (!data.EndsWith(ResourceStringLoader.LookupString(18740)))
@@ -695,7 +728,7 @@ namespace Independentsoft.Email.Pop3
 
             string data = ReadLine();
 
-            while (!data.EndsWith(ResourceStringLoader.LookupString(18740)))
+            while (!data.StartsWith(ResourceStringLoader.LookupString(18665)) && !data.EndsWith(ResourceStringLoader.LookupString(18740)))
             {
                 data = data + ReadLine();
             }
@@ -824,12 +857,22 @@ namespace Independentsoft.Email.Pop3
 
             byte[] buffer = new byte[2048];
 
+            // Reads on until the reply ends with a line break, as a reply may come in pieces.
             while (true)
             {
                 int amountRead = stream.Read(buffer, 0, buffer.Length);
 
-                returnString = System.Text.Encoding.UTF8.GetString(buffer, 0, amountRead);
-                break;
+                if (amountRead == 0)
+                {
+                    throw new Pop3Exception("Connection is closed");
+                }
+
+                returnString += System.Text.Encoding.UTF8.GetString(buffer, 0, amountRead);
+
+                if (returnString.EndsWith(Constants.CRLF))
+                {
+                    break;
+                }
             }
 
             AppendLog(returnString);
