@@ -91,7 +91,7 @@ Public Class MyService
             _threadRunner.WorkerReportsProgress = True
             _threadRunner.WorkerSupportsCancellation = True
             AddHandler _threadRunner.DoWork, AddressOf Me.RUN_THREAD
-            AddHandler _threadRunner.RunWorkerCompleted, AddressOf Me.Thread1_Completed
+            AddHandler _threadRunner.RunWorkerCompleted, AddressOf Me.ThreadRunner_Completed
 
 
             'Timer starts here.
@@ -131,9 +131,6 @@ Public Class MyService
 
         Try
 
-            Dim check As Boolean = False
-
-
             Dim _worker As New clsWorker(MyLogger, My.Settings.MyConnectionString, 0, My.Settings.FB_DATASOURCE, My.Settings.FB_DATABASE, My.Settings.FB_USER, My.Settings.FB_PW, My.Settings.USE_WM, My.Settings.EmailAccountID, "")
             _worker.Start_WorkingProfiles(False)
 
@@ -155,12 +152,10 @@ Public Class MyService
     ''' <summary>
     ''' A run that finishes normally logs nothing here.
     ''' </summary>
-    Private Sub Thread1_Completed(sender As Object, e As RunWorkerCompletedEventArgs)
+    Private Sub ThreadRunner_Completed(sender As Object, e As RunWorkerCompletedEventArgs)
 
         'This event handler is executed after the background worker is done or an error occurs.
         Try
-            Dim msgtext As String = ""
-
             If e.Cancelled Then
                 System.Diagnostics.EventLog.WriteEntry("NL EmailProfiler", "The thread was cancelled!", EventLogEntryType.Error)
                 Logger.Warn("## The thread was cancelled.")
