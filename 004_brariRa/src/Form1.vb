@@ -17,8 +17,6 @@ Public Class Form1
     Dim Logger As SelviRex.Modules.Logging.Logger
     Shared MyLogger As SelviRex.Modules.Logging.LogConfig
 
-    Private _Worklist As List(Of String)
-
     Dim MyDatabase As MSSQLServer
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -78,7 +76,7 @@ Public Class Form1
         Dim MyDirectory As New DirectoryInfo(bsifolderbrowser.Caption)
         ' Only files directly in the chosen folder are scanned, not subfolders.
         Dim filearray As FileInfo() = MyDirectory.GetFiles()
-        Dim oAttachmentFileString As Object = Nothing
+        Dim oAttachmentFileString As String = Nothing
 
         For Each ofile As FileInfo In filearray
 
@@ -89,9 +87,6 @@ Public Class Form1
                     Continue For
                 End If
 
-                Dim _Worklist As New List(Of String)
-                _Worklist.Add(ofile.FullName)
-
                 Dim MyMsg As New Independentsoft.Email.Mime.Message(ofile.FullName)
 
                 Dim mID As String = MyMsg.MessageID
@@ -101,11 +96,10 @@ Public Class Form1
 
                 ListBox1.Items.Add(String.Format("Working on email from: {0}...Subject: {1}", MyMsg.From.EmailAddress, MyMsg.Subject))
 
-                Dim AttNum As Integer = 0
                 For Each oAttachment As Independentsoft.Email.Mime.Attachment In MyMsg.GetAttachments
 
                     ' Lowercased so the extension checks below also accept ".PDF" or ".Docx".
-                    Dim attname As String = oAttachment.GetFileName().ToString.ToLower()
+                    Dim attname As String = oAttachment.GetFileName().ToLower()
 
                     Dim bisvalidattachment As Boolean = False
 
@@ -129,8 +123,6 @@ Public Class Form1
                         Logger.Info(String.Format("Invalid FileExtension [{0}]", attname))
                         Continue For
                     End If
-
-                    AttNum += 1
 
                     Dim strWorking As String = String.Format("  Working on Attachment [{0}]", oAttachment.GetFileName())
 
@@ -161,7 +153,7 @@ Public Class Form1
                         ' Neither the message ID nor a raw fallback name is filtered for path
                         ' characters, so the combined path is resolved and compared against the
                         ' temp folder before anything is written.
-                        If Not IsInsideFolder(bsitemppath.Caption, CStr(oAttachmentFileString)) Then
+                        If Not IsInsideFolder(bsitemppath.Caption, oAttachmentFileString) Then
                             Logger.Warn(String.Format("Attachment path [{0}] is outside of the temp folder and will be skipped", oAttachmentFileString))
                             Continue For
                         End If
