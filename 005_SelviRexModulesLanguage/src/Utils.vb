@@ -47,18 +47,18 @@ Public Class Utils
         Dim sb As New StringBuilder
         ' True while output is empty or ends in a dash, so extra spaces add no dash: "  Hello
         ' World! " gives "hello-world".
-        Dim slugCase As Boolean = True
+        Dim lastWasDash As Boolean = True
         For Each ch As Char In s
             If Char.IsLetterOrDigit(ch) Then
                 sb.Append(Char.ToLower(ch))
-                slugCase = False
-            ElseIf Char.IsWhiteSpace(ch) AndAlso Not slugCase Then
+                lastWasDash = False
+            ElseIf Char.IsWhiteSpace(ch) AndAlso Not lastWasDash Then
                 sb.Append("-"c)
-                slugCase = True
+                lastWasDash = True
             End If
         Next
         ' Here the last character is always that trailing dash.
-        If slugCase AndAlso sb.Length > 0 Then
+        If lastWasDash AndAlso sb.Length > 0 Then
             sb.Length -= 1   'remove last -
         End If
         Return sb.ToString
