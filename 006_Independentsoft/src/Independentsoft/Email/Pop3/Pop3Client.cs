@@ -339,8 +339,8 @@ namespace Independentsoft.Email.Pop3
 
             if (pwBytes.GetLength(0) > ipad.GetLength(0))
             {
-                ConstantProvider b = new EmailLogWriter();
-                b.DigestCompute(pwBytes).CopyTo(ipad, 0);
+                Md5HasherBase md5 = new Md5Hasher();
+                md5.DigestCompute(pwBytes).CopyTo(ipad, 0);
             }
             else
             {
@@ -352,7 +352,7 @@ namespace Independentsoft.Email.Pop3
                 ipad[i] ^= 0x36;
             }
 
-            ConstantProvider md = new EmailLogWriter();
+            Md5HasherBase md = new Md5Hasher();
 
             md.TransformBlock(ipad, 0, ipad.GetLength(0), ipad, 0);
             md.TransformFinalBlock(challengeBytes, 0, challengeBytes.GetLength(0));
@@ -364,7 +364,7 @@ namespace Independentsoft.Email.Pop3
                 ipad[j] ^= 0x6a;
             }
 
-            md = new EmailLogWriter();
+            md = new Md5Hasher();
 
             md.TransformBlock(ipad, 0, ipad.GetLength(0), ipad, 0);
             md.TransformFinalBlock(innerHash, 0, innerHash.GetLength(0));
@@ -401,7 +401,7 @@ namespace Independentsoft.Email.Pop3
 
             byte[] digestOut;
 
-            ConstantProvider md = new EmailLogWriter();
+            Md5HasherBase md = new Md5Hasher();
             digestOut = md.DigestCompute(pwBytes);
 
             String returnString = "";

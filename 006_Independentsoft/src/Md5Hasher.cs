@@ -1,9 +1,9 @@
 /// <summary>
 /// Declares no members of its own here.
 /// </summary>
-internal class EmailLogWriter : ConstantProvider
+internal class Md5Hasher : Md5HasherBase
 {
-    internal EmailLogWriter()
+    internal Md5Hasher()
     {
     }
 }

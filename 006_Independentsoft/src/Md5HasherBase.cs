@@ -1,9 +1,9 @@
 using System.Security.Cryptography;
 
 /// <summary>
-/// MD5 hash base of EmailLogWriter (CRAM-MD5 and APOP): hands each call on to the framework's MD5.
+/// MD5 hash base of Md5Hasher (CRAM-MD5 and APOP): hands each call on to the framework's MD5.
 /// </summary>
-internal class ConstantProvider
+internal class Md5HasherBase
 {
     private readonly MD5 md5 = MD5.Create();
 
