@@ -331,9 +331,9 @@ namespace Independentsoft.Email.Pop3
 
         private byte[] CramMD5(string password, string challenge)
         {
-            return Crammd5(System.Text.Encoding.ASCII.GetBytes(challenge), System.Text.Encoding.ASCII.GetBytes(password));
+            return HmacMd5(System.Text.Encoding.ASCII.GetBytes(challenge), System.Text.Encoding.ASCII.GetBytes(password));
         }
-        private byte[] Crammd5(byte[] challengeBytes, byte[] pwBytes)
+        private byte[] HmacMd5(byte[] challengeBytes, byte[] pwBytes)
         {
             byte[] ipad = new byte[64];
 
