@@ -227,7 +227,7 @@ internal sealed class DeflateTables
     /// <summary>
     /// Symbols with zero length are left out so they never appear in the tree.
     /// </summary>
-    internal static NumericProvider BuildTree(CodeEntry[] codes)
+    internal static HuffmanNode BuildTree(CodeEntry[] codes)
     {
         TreeEntry[] entries = new TreeEntry[codes.Length];
         int count = 0;
@@ -245,11 +245,11 @@ internal sealed class DeflateTables
         return BuildNode(entries, count, 0, 0);
     }
 
-    private static NumericProvider BuildNode(TreeEntry[] entries, int count, int prefix, int depth)
+    private static HuffmanNode BuildNode(TreeEntry[] entries, int count, int prefix, int depth)
     {
         TreeEntry[] zeroEntries = new TreeEntry[count];
         TreeEntry[] oneEntries = new TreeEntry[count];
-        NumericProvider node = new NumericProvider();
+        HuffmanNode node = new HuffmanNode();
         node.IsLeaf = false;
         int zeroCount = 0;
         int oneCount = 0;

@@ -11,19 +11,19 @@ internal struct CodeEntry
 
 internal class BlockTrees
 {
-    internal NumericProvider LiteralTree;
-    internal NumericProvider DistanceTree;
+    internal HuffmanNode LiteralTree;
+    internal HuffmanNode DistanceTree;
 }
 
 /// <summary>
 /// A node of a decoding tree: a leaf holds its symbol, an inner node its 0 (Left) and 1 (Right) branches.
 /// </summary>
-internal class NumericProvider
+internal class HuffmanNode
 {
     internal bool IsLeaf;
     internal int Symbol;
-    internal NumericProvider Left;
-    internal NumericProvider Right;
+    internal HuffmanNode Left;
+    internal HuffmanNode Right;
 }
 
 internal class IntList : List<int>
