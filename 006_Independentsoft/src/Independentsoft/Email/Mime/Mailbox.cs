@@ -35,48 +35,48 @@ namespace Independentsoft.Email.Mime
 			value = value.Trim();
 			// The marker from the resource table becomes "@".
 			value = value.Replace(ResourceStringLoader.LookupString(16988), "@");
-			int num = value.LastIndexOf('<');
-			int num2 = value.LastIndexOf('>');
-			string text = null;
-			string text2 = null;
+			int openBracket = value.LastIndexOf('<');
+			int closeBracket = value.LastIndexOf('>');
+			string address = null;
+			string displayName = null;
 			// "Name <addr>" form: text before the last '<' is the name and text inside the
 			// brackets is the address. Without brackets the whole value is the address.
-			if (num > -1 && num2 > num)
+			if (openBracket > -1 && closeBracket > openBracket)
 			{
-				text2 = value.Substring(0, num);
-				text = value.Substring(num + 1, num2 - num - 1);
+				displayName = value.Substring(0, openBracket);
+				address = value.Substring(openBracket + 1, closeBracket - openBracket - 1);
 			}
 			else
 			{
-				text = value;
+				address = value;
 			}
-			if (text2 != null)
+			if (displayName != null)
 			{
 				// Strips spaces and quotes around the name, so "\"Ann\" " becomes "Ann".
-				text2 = text2.Trim(' ', '"');
+				displayName = displayName.Trim(' ', '"');
 			}
-			emailAddress = text;
-			name = text2;
+			emailAddress = address;
+			name = displayName;
 		}
 
 		public override string ToString()
 		{
-			string text = null;
-			string text2 = null;
+			string quotedName = null;
+			string bracketedAddress = null;
 			if (name != null && name.Length > 0)
 			{
-				text = "\"" + name.Trim() + "\" ";
+				quotedName = "\"" + name.Trim() + "\" ";
 			}
 			if (emailAddress != null && emailAddress.Length > 0)
 			{
-				text2 = "<" + emailAddress.Trim() + ">";
+				bracketedAddress = "<" + emailAddress.Trim() + ">";
 			}
 			// Without a name only "<addr>" is returned; if both are empty the result is null.
-			if (text == null)
+			if (quotedName == null)
 			{
-				return text2;
+				return bracketedAddress;
 			}
-			return text + text2;
+			return quotedName + bracketedAddress;
 		}
 
 		public string Name
