@@ -124,14 +124,14 @@ namespace Independentsoft.Email.Mime
 			{
 				// Only the first quote pair of the remaining text is looked at, so a semicolon
 				// inside a later quoted value still splits it.
-				int index2 = contentType.IndexOf(EmailConst.Quotation);
-				int index3 = contentType.IndexOf(EmailConst.Quotation, index2 + 1);
+				int openQuote = contentType.IndexOf(EmailConst.Quotation);
+				int closeQuote = contentType.IndexOf(EmailConst.Quotation, openQuote + 1);
 					
-				// When no quote exists, index2 is -1 and index3 is the first quote or -1, so the
+				// When no quote exists, openQuote is -1 and closeQuote is the first quote or -1, so the
 				// test fails and the semicolon splits.
-				if(index2 < index && index < index3)
+				if(openQuote < index && index < closeQuote)
 				{
-					index = contentType.IndexOf(EmailConst.SemiColon, index3 + 1);
+					index = contentType.IndexOf(EmailConst.SemiColon, closeQuote + 1);
 				}
 				else
 				{
