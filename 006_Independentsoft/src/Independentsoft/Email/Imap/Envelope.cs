@@ -115,20 +115,20 @@ namespace Independentsoft.Email.Imap
 			}
 
 			string addressString = null;
-			Mailbox address2 = null;
+			Mailbox mailbox = null;
 			// Without both a mailbox name and a host, as in a group marker, there is no address.
 			if (mailboxName != null && host != null)
 			{
 				addressString = mailboxName + "@" + host;
-				address2 = new Mailbox(addressString, displayName);
+				mailbox = new Mailbox(addressString, displayName);
 				
 			}
 
 			IList<Mailbox> mailboxes = new List<Mailbox>();
 
-			if (address2 != null)
+			if (mailbox != null)
 			{
-				mailboxes.Add(address2);
+				mailboxes.Add(mailbox);
 			}
 
 			return mailboxes;
