@@ -127,12 +127,12 @@ namespace Independentsoft.Email.Mime
 			{
 				return;
 			}
-			for (int num = list.Count - 1; num >= 0; num--)
+			for (int i = list.Count - 1; i >= 0; i--)
 			{
-				Header header = (Header)list[num];
+				Header header = (Header)list[i];
 				if (header != null && header.Name != null && header.Name.ToLower() == name.ToLower())
 				{
-					list.RemoveAt(num);
+					list.RemoveAt(i);
 				}
 			}
 		}
