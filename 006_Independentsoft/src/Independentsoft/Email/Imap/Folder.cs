@@ -64,11 +64,11 @@ namespace Independentsoft.Email.Imap
 				path = path.Substring(0, path.Length - 1);
 			}
 			
-			int slashIndex = path.LastIndexOf(delimiter);
+			int delimiterIndex = path.LastIndexOf(delimiter);
 
-			if (slashIndex > -1)
+			if (delimiterIndex > -1)
 			{
-				this.FolderName = path.Substring(slashIndex + 1);
+				this.FolderName = path.Substring(delimiterIndex + 1);
 			}
 			else
 			{
