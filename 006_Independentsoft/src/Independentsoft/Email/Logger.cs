@@ -82,9 +82,9 @@ namespace Independentsoft
                 WriteLogEventHandler handler = _writeLog;
                 if (handler != null)
                 {
-                    WriteLogEventArgs event_ = this.writeLogEventArgs;
-                    event_.LogText = value;
-                    handler(this, event_);
+                    WriteLogEventArgs eventArgs = this.writeLogEventArgs;
+                    eventArgs.LogText = value;
+                    handler(this, eventArgs);
                 }
 
                 if (streamWriter != null && stream.CanWrite)
@@ -104,9 +104,9 @@ namespace Independentsoft
                 WriteLogEventHandler handler = _writeLog;
                 if (handler != null)
                 {
-                    WriteLogEventArgs event_ = this.writeLogEventArgs;
-                    event_.LogText = line;
-                    handler(this, event_);
+                    WriteLogEventArgs eventArgs = this.writeLogEventArgs;
+                    eventArgs.LogText = line;
+                    handler(this, eventArgs);
                 }
 
                 if (streamWriter != null && stream.CanWrite)
