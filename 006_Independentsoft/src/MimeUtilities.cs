@@ -16,7 +16,7 @@ internal class MimeUtilities
 	internal static readonly char[] WhitespaceChars = new char[] { ' ', '\t' };
 	internal static readonly string Newline = ResourceStringLoader.LookupString(17420);
 	internal static readonly char[] SpaceChars = new char[] { ' ' };
-	internal static readonly char[] ScratchChars = new char[] { '"' };
+	internal static readonly char[] QuoteChars = new char[] { '"' };
 
 	/// <summary>
 	/// CharsetReplacements and CharsetNames are parallel arrays. The entry at index i replaces the
