@@ -289,7 +289,7 @@ internal class MimeUtilities
 	/// Always false for one specific charset name. Otherwise it is the same test as
 	/// ContainsNonAscii.
 	/// </summary>
-	internal static bool ContainsAnyCharOf(string charset, string value)
+	internal static bool ContainsNonAscii(string charset, string value)
 	{
 		if(charset.ToLower() != ResourceStringLoader.LookupString(20106))
 		{
