@@ -51,8 +51,8 @@ namespace Independentsoft.Email.Imap
 			}
 			else
 			{
-				index = inputString.IndexOf((char)34);
-				endIndex = inputString.IndexOf((char)34, index + 1);
+				index = inputString.IndexOf('"');
+				endIndex = inputString.IndexOf('"', index + 1);
 				// If no closing quote is found, the field stays null and the input is not
 				// advanced.
 				if(endIndex > index)
@@ -79,8 +79,8 @@ namespace Independentsoft.Email.Imap
 			}
 			else
 			{
-				index = inputString.IndexOf((char)34);
-				endIndex = inputString.IndexOf((char)34, index + 1);
+				index = inputString.IndexOf('"');
+				endIndex = inputString.IndexOf('"', index + 1);
 				if(endIndex > index)
 				{
 					route = inputString.Substring(index + 1, endIndex - 1 - index);
@@ -94,8 +94,8 @@ namespace Independentsoft.Email.Imap
 			}
 			else
 			{
-				index = inputString.IndexOf((char)34);
-				endIndex = inputString.IndexOf((char)34, index + 1);
+				index = inputString.IndexOf('"');
+				endIndex = inputString.IndexOf('"', index + 1);
 				if (endIndex > index)
 				{
 					mailboxName = inputString.Substring(index + 1, endIndex - 1 - index);
@@ -106,8 +106,8 @@ namespace Independentsoft.Email.Imap
 			// Host is the last field, so the input is not advanced after it.
 			if (!inputString.StartsWith("NIL"))
 			{
-				index = inputString.IndexOf((char)34);
-				endIndex = inputString.IndexOf((char)34, index + 1);
+				index = inputString.IndexOf('"');
+				endIndex = inputString.IndexOf('"', index + 1);
 				if (endIndex > index)
 				{
 					host = inputString.Substring(index + 1, endIndex - 1 - index);
