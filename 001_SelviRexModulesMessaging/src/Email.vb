@@ -57,7 +57,7 @@ Public Class Email
                 _logger.Debug("Fetching messages...")
                 ' Passing False fetches without setting the \Seen flag. A login test therefore
                 ' does not consume messages that FetchIMAPMessages would return later.
-                Dim messages = Client.GetMessages(uids, False, Folder)
+                Client.GetMessages(uids, False, Folder)
                 _logger.Debug("Messages fetched")
                 Client.Dispose()
             End Using
@@ -101,7 +101,7 @@ Public Class Email
                     ' GetTempFileName creates an empty file. It is overwritten below and removed
                     ' once parsed.
                     Dim filename As String = IO.Path.GetTempFileName
-                    Dim result As Boolean = WriteMessageToFile(mail, filename)
+                    WriteMessageToFile(mail, filename)
                     ' The MailMessage is round-tripped through an .eml file to get an
                     ' Independentsoft Message. The file is deleted right after, so parsing has to
                     ' finish here.
@@ -215,7 +215,7 @@ Public Class Email
                     ' MsgBox blocks once per message, so this routine needs an interactive desktop
                     ' session.
                     MsgBox(String.Format("Working on email: UniqueID: {0} - Subject:{1} - Date {2}", envelopes(i).UniqueID, envelopes(i).Subject, envelopes(i).Date.ToString))
-                    Dim MyMsg As Message = myclient.GetMessage(envelopes(i).UniqueID)
+                    myclient.GetMessage(envelopes(i).UniqueID)
                 End If
             Next
             myclient.Disconnect()

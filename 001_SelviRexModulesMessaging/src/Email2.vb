@@ -130,7 +130,7 @@ Public Class Email2
             Logger.Debug("Fetching Folder [{0}]", pFolder)
             ' Selecting a folder needs an authenticated session, so success here confirms the
             ' login.
-            Dim X = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Test succeeded!")
             Return True
@@ -172,11 +172,10 @@ Public Class Email2
     Public Function Get_IMAPMessages(pClient As IMAP, Optional pFolder As String = "Inbox") As List(Of IMail)
         Logger.Info("Fetching Messages in Folder [{0}]", pFolder)
         Dim ReturnMails As New List(Of IMail)
-        Dim FolderStatus As FolderStatus
 
         Try
             Logger.Debug("Fetching Folder [{0}]", pFolder)
-            FolderStatus = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Fetching Unseen UUIDs")
             DisableExcessiveLogging = True
@@ -212,11 +211,10 @@ Public Class Email2
     Public Function Get_IMAPMessage(pClient As IMAP, pMessageId As String, Optional pFolder As String = "Inbox") As IMail
         Logger.Info("Fetching Message [{0}]", pMessageId)
         Dim ReturnMail As IMail = Nothing
-        Dim Folder_Status As FolderStatus
 
         Try
             Logger.Debug("Fetching Folder [{0}]", pFolder)
-            Folder_Status = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Fetching UUIDs")
             ' The Message-ID is not looked up on the server; all UIDs are fetched and their
@@ -432,7 +430,7 @@ Public Class Email2
                 Logger.Debug("Converter created")
                 Dim mail = converter.CreateMessage()
                 Logger.Debug("Message created")
-                Dim bytes() = mail.Render()
+                mail.Render()
                 Logger.Debug("Message rendered")
                 mail.Save(VersionedEmlPath)
                 Logger.Debug("Message saved")
