@@ -322,11 +322,11 @@ Public Class Email
                              Optional Test As Boolean = False)
 
 
-        Dim mailreceipiants() As String
-        Dim myMesssage As New System.Net.Mail.MailMessage
+        Dim mailrecipients() As String
+        Dim myMessage As New System.Net.Mail.MailMessage
         Dim myClient As New Net.Mail.SmtpClient
         Dim Err_Occurred As Boolean = False
-        Dim oMailReceipiant As String
+        Dim oMailRecipient As String
 
         Try
 
@@ -335,20 +335,20 @@ Public Class Email
                 ' Split keeps empty entries, so a trailing or doubled ";" yields an empty address.
                 ' MailAddress then throws after the earlier recipients were already sent, so False
                 ' does not mean nothing went out.
-                mailreceipiants = mailto.Split(";")
+                mailrecipients = mailto.Split(";")
             Else
-                ReDim Preserve mailreceipiants(0)
-                mailreceipiants(0) = mailto
+                ReDim Preserve mailrecipients(0)
+                mailrecipients(0) = mailto
             End If
 
 
             ' Each recipient gets its own message and SMTP client, so recipients never see each
             ' other's addresses. An exception ends the loop, and later recipients get no mail.
-            For Each oMailReceipiant In mailreceipiants
+            For Each oMailRecipient In mailrecipients
 
-                myMesssage = New System.Net.Mail.MailMessage
+                myMessage = New System.Net.Mail.MailMessage
 
-                _logger.Debug(String.Format("oMailReceipiant [{0}]", oMailReceipiant))
+                _logger.Debug(String.Format("oMailReceipiant [{0}]", oMailRecipient))
                 _logger.Debug(String.Format("mailsmtp [{0}]", mailsmtp))
 
                 Try
@@ -377,18 +377,18 @@ Public Class Email
                 myClient.Credentials = New System.Net.NetworkCredential(mailUser, mailPW)
                 myClient.UseDefaultCredentials = False
                 If Test Then
-                    myMesssage.Body = String.Format("This is the body (text will be replaced within profile)! <br> mailsmtp: {0} <br> mailport: {1} <br> mailUser: {2} <br> mailPW: XXXX <br> AUTH_TYPE: {3}", mailsmtp, mailport, mailUser, AUTH_TYPE)
+                    myMessage.Body = String.Format("This is the body (text will be replaced within profile)! <br> mailsmtp: {0} <br> mailport: {1} <br> mailUser: {2} <br> mailPW: XXXX <br> AUTH_TYPE: {3}", mailsmtp, mailport, mailUser, AUTH_TYPE)
                 Else
-                    myMesssage.Body = mailBody
+                    myMessage.Body = mailBody
                 End If
 
                 _logger.Debug(String.Format("mailBody [{0}]", mailBody))
 
                 ' With both Body and an alternate view set, the message becomes
                 ' multipart/alternative. The body goes out as plain text and again as text/html.
-                Dim htmlView As System.Net.Mail.AlternateView = System.Net.Mail.AlternateView.CreateAlternateViewFromString(myMesssage.Body)
+                Dim htmlView As System.Net.Mail.AlternateView = System.Net.Mail.AlternateView.CreateAlternateViewFromString(myMessage.Body)
                 htmlView.ContentType = New System.Net.Mime.ContentType("text/html")
-                myMesssage.AlternateViews.Add(htmlView)
+                myMessage.AlternateViews.Add(htmlView)
 
                 _logger.Debug(String.Format("attachmentString [{0}]", attachmentString))
                 If attachmentString <> "" Then
@@ -396,25 +396,25 @@ Public Class Email
                     ' The file is opened once per recipient. A missing file throws into the outer
                     ' Catch after the earlier recipients were already sent.
                     Dim a As New System.Net.Mail.Attachment(attachmentString)
-                    myMesssage.Attachments.Add(a)
+                    myMessage.Attachments.Add(a)
                 Else
                     _logger.Debug("No Attachment.")
                 End If
 
                 _logger.Debug(String.Format("mailfrom [{0}]", mailfrom))
-                myMesssage.From = New System.Net.Mail.MailAddress(mailfrom)
+                myMessage.From = New System.Net.Mail.MailAddress(mailfrom)
 
                 _logger.Debug(String.Format("mailSubject [{0}]", mailSubject))
-                myMesssage.Subject = mailSubject
-                myMesssage.To.Add(New System.Net.Mail.MailAddress(oMailReceipiant))
+                myMessage.Subject = mailSubject
+                myMessage.To.Add(New System.Net.Mail.MailAddress(oMailRecipient))
 
                 _logger.Debug("Now Sending mail...")
 
-                myClient.Send(myMesssage)
-                myMesssage.Dispose()
+                myClient.Send(myMessage)
+                myMessage.Dispose()
 
                 _logger.Debug("Mail has been sent!")
-                _logger.Info("Message to " & oMailReceipiant & " has been send.")
+                _logger.Info("Message to " & oMailRecipient & " has been send.")
 
             Next
 
@@ -439,11 +439,11 @@ Public Class Email
                     _logger.Info(String.Format("myClient.Port: {0}", myClient.Port.ToString))
                     _logger.Info(String.Format("myClient.EnableSsl: {0}", myClient.EnableSsl.ToString))
                 End If
-                If Not IsNothing(myMesssage) Then
-                    _logger.Info(String.Format("myMesssage.Subject: {0}", myMesssage.Subject.ToString))
+                If Not IsNothing(myMessage) Then
+                    _logger.Info(String.Format("myMesssage.Subject: {0}", myMessage.Subject.ToString))
                     ' This logs the complete body at Info level.
-                    _logger.Info(String.Format("myMesssage.Body: {0}", myMesssage.Body.ToString))
-                    _logger.Info(String.Format("myMesssage.From: {0}", myMesssage.From.ToString))
+                    _logger.Info(String.Format("myMesssage.Body: {0}", myMessage.Body.ToString))
+                    _logger.Info(String.Format("myMesssage.From: {0}", myMessage.From.ToString))
                 End If
 
             Catch ex2 As Exception
@@ -471,7 +471,7 @@ Public Class Email
     ''' <returns></returns>
     Public Function New_EmailISoft(ByVal mailSubject As String, ByVal mailBody As String, ByVal mailto As String, ByVal from_mailaddress As String, ByVal from_name As String, ByVal mailsmtp As String, mailport As Integer, mailUser As String, mailPW As String, AUTH_TYPE As String, ByVal SENDER_INSTANCE As String, Optional attment As String = "")
         Dim Err_Occured As Boolean
-        Dim mailreceipiants() As String
+        Dim mailrecipients() As String
 
         Try
 
@@ -486,16 +486,16 @@ Public Class Email
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
             _logger.Debug("in Email_Send_Independentsoft..")
             If mailto.Contains(";") Then
-                mailreceipiants = mailto.Split(";")
+                mailrecipients = mailto.Split(";")
             Else
-                ReDim Preserve mailreceipiants(0)
-                mailreceipiants(0) = mailto
+                ReDim Preserve mailrecipients(0)
+                mailrecipients(0) = mailto
             End If
             Err_Occured = False
 
             ' Errors for one recipient are caught inside the loop, so the remaining recipients are
             ' still tried.
-            For Each oMailTo As String In mailreceipiants
+            For Each oMailTo As String In mailrecipients
 
                 _logger.Debug(String.Format("Working on email for {0}..", oMailTo))
                 Try
