@@ -261,9 +261,9 @@ Public Class Email2
             mb.To.Add(New Headers.MailBox(pReceiver))
             mb.Subject = pSubject
             mb.Text = pBody
-            Dim message1 = mb.Create()
+            Dim message = mb.Create()
 
-            Dim rs As ISendMessageResult = pClient.SendMessage(message1)
+            Dim rs As ISendMessageResult = pClient.SendMessage(message)
             If (rs.Status = SendMessageStatus.Success) Then
                 Logger.Debug("Message sent successful!")
                 Return True
@@ -293,11 +293,11 @@ Public Class Email2
             Dim CleanTargetFilePath = FileEx.GetCleanPath(TargetFilePath)
             ' A versioned name keeps an existing file with the same name from being overwritten.
             Dim VersionedTargetFilePath = FileEx.GetVersionedFilename(CleanTargetFilePath)
-            Dim pEMLMail = MailBuilder.CreateFromEmlFile(FilePath)
-            pEMLMail.RemoveAttachments()
+            Dim EMLMail = MailBuilder.CreateFromEmlFile(FilePath)
+            EMLMail.RemoveAttachments()
             ' This output is not added to TempFiles, so Clear_TempFiles leaves it and the caller
             ' owns it.
-            pEMLMail.Save(VersionedTargetFilePath)
+            EMLMail.Save(VersionedTargetFilePath)
             Return VersionedTargetFilePath
         Catch ex As Exception
             Logger.Error(ex)
@@ -309,12 +309,12 @@ Public Class Email2
         Try
             Dim ReturnAttachments As New List(Of String)
             Dim FilePath = MaybeConvert_MsgToEml(pFileName)
-            Dim pEMLMail = MailBuilder.CreateFromEmlFile(FilePath)
+            Dim EMLMail = MailBuilder.CreateFromEmlFile(FilePath)
 
             Dim TempDirectory = Path.GetTempPath()
-            If pEMLMail.Attachments.Count = 0 Then Return New List(Of String)
+            If EMLMail.Attachments.Count = 0 Then Return New List(Of String)
 
-            For Each attachment In pEMLMail.Attachments
+            For Each attachment In EMLMail.Attachments
                 ' SafeFileName is joined to the temp directory, and the versioned name keeps two
                 ' attachments with the same name from overwriting each other.
                 Dim attachment_name = Path.Combine(TempDirectory, attachment.SafeFileName)
