@@ -534,7 +534,7 @@ Public Class Email
                         Else
                             ' A missing attachment file only logs a warning, and the mail is still
                             ' sent without it.
-                            _logger.Warn(String.Format("Attachment {0} is not existing!", attment.ToString))
+                            _logger.Warn(String.Format("Attachment {0} is not existing!", attment))
                         End If
                     End If
                     Try

@@ -416,7 +416,7 @@ Public Class Email2
 
     Private Function DoConvertMsgToEmlFile(pMsgFile As String) As String
         Try
-            Logger.Debug("Converting Msg file to Eml: [{0}]", pMsgFile?.ToString())
+            Logger.Debug("Converting Msg file to Eml: [{0}]", pMsgFile)
             Dim TempDirectory = Path.GetTempPath()
             Dim FilenameNoExt = Path.GetFileNameWithoutExtension(pMsgFile)
             Dim CleanFileName = RemoveInvalidCharacters(FilenameNoExt)
