@@ -130,7 +130,7 @@ Public Class Email2
             Logger.Debug("Fetching Folder [{0}]", pFolder)
             ' Selecting a folder needs an authenticated session, so success here confirms the
             ' login.
-            Dim X = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Test succeeded!")
             Return True
@@ -172,11 +172,10 @@ Public Class Email2
     Public Function Get_IMAPMessages(pClient As IMAP, Optional pFolder As String = "Inbox") As List(Of IMail)
         Logger.Info("Fetching Messages in Folder [{0}]", pFolder)
         Dim ReturnMails As New List(Of IMail)
-        Dim FolderStatus As FolderStatus
 
         Try
             Logger.Debug("Fetching Folder [{0}]", pFolder)
-            FolderStatus = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Fetching Unseen UUIDs")
             DisableExcessiveLogging = True
@@ -212,11 +211,10 @@ Public Class Email2
     Public Function Get_IMAPMessage(pClient As IMAP, pMessageId As String, Optional pFolder As String = "Inbox") As IMail
         Logger.Info("Fetching Message [{0}]", pMessageId)
         Dim ReturnMail As IMail = Nothing
-        Dim Folder_Status As FolderStatus
 
         Try
             Logger.Debug("Fetching Folder [{0}]", pFolder)
-            Folder_Status = pClient.Select(pFolder)
+            pClient.Select(pFolder)
 
             Logger.Debug("Fetching UUIDs")
             ' The Message-ID is not looked up on the server; all UIDs are fetched and their
@@ -263,9 +261,9 @@ Public Class Email2
             mb.To.Add(New Headers.MailBox(pReceiver))
             mb.Subject = pSubject
             mb.Text = pBody
-            Dim message1 = mb.Create()
+            Dim message = mb.Create()
 
-            Dim rs As ISendMessageResult = pClient.SendMessage(message1)
+            Dim rs As ISendMessageResult = pClient.SendMessage(message)
             If (rs.Status = SendMessageStatus.Success) Then
                 Logger.Debug("Message sent successful!")
                 Return True
@@ -295,11 +293,11 @@ Public Class Email2
             Dim CleanTargetFilePath = FileEx.GetCleanPath(TargetFilePath)
             ' A versioned name keeps an existing file with the same name from being overwritten.
             Dim VersionedTargetFilePath = FileEx.GetVersionedFilename(CleanTargetFilePath)
-            Dim pEMLMail = MailBuilder.CreateFromEmlFile(FilePath)
-            pEMLMail.RemoveAttachments()
+            Dim EMLMail = MailBuilder.CreateFromEmlFile(FilePath)
+            EMLMail.RemoveAttachments()
             ' This output is not added to TempFiles, so Clear_TempFiles leaves it and the caller
             ' owns it.
-            pEMLMail.Save(VersionedTargetFilePath)
+            EMLMail.Save(VersionedTargetFilePath)
             Return VersionedTargetFilePath
         Catch ex As Exception
             Logger.Error(ex)
@@ -311,12 +309,12 @@ Public Class Email2
         Try
             Dim ReturnAttachments As New List(Of String)
             Dim FilePath = MaybeConvert_MsgToEml(pFileName)
-            Dim pEMLMail = MailBuilder.CreateFromEmlFile(FilePath)
+            Dim EMLMail = MailBuilder.CreateFromEmlFile(FilePath)
 
             Dim TempDirectory = Path.GetTempPath()
-            If pEMLMail.Attachments.Count = 0 Then Return New List(Of String)
+            If EMLMail.Attachments.Count = 0 Then Return New List(Of String)
 
-            For Each attachment In pEMLMail.Attachments
+            For Each attachment In EMLMail.Attachments
                 ' SafeFileName is joined to the temp directory, and the versioned name keeps two
                 ' attachments with the same name from overwriting each other.
                 Dim attachment_name = Path.Combine(TempDirectory, attachment.SafeFileName)
@@ -418,7 +416,7 @@ Public Class Email2
 
     Private Function DoConvertMsgToEmlFile(pMsgFile As String) As String
         Try
-            Logger.Debug("Converting Msg file to Eml: [{0}]", pMsgFile?.ToString())
+            Logger.Debug("Converting Msg file to Eml: [{0}]", pMsgFile)
             Dim TempDirectory = Path.GetTempPath()
             Dim FilenameNoExt = Path.GetFileNameWithoutExtension(pMsgFile)
             Dim CleanFileName = RemoveInvalidCharacters(FilenameNoExt)
@@ -432,7 +430,7 @@ Public Class Email2
                 Logger.Debug("Converter created")
                 Dim mail = converter.CreateMessage()
                 Logger.Debug("Message created")
-                Dim bytes() = mail.Render()
+                mail.Render()
                 Logger.Debug("Message rendered")
                 mail.Save(VersionedEmlPath)
                 Logger.Debug("Message saved")
