@@ -282,7 +282,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btntestImap.Click
+    Private Sub btntestImap_Click(sender As Object, e As EventArgs) Handles btntestImap.Click
         My.Settings.Save()
 
         Dim emailId As Integer

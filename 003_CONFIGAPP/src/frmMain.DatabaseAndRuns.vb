@@ -399,7 +399,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub ToolStripButton28_Click(sender As Object, e As EventArgs) Handles tsbtnRunLocalMail.Click
+    Private Sub tsbtnRunLocalMail_Click(sender As Object, e As EventArgs) Handles tsbtnRunLocalMail.Click
         If Not IsNumeric(ToolStripEmailAccountID.Text) Then
             MsgBox("Choose an email-Profile before running processes!", MsgBoxStyle.Exclamation)
             Exit Sub
@@ -434,7 +434,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mWorker_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
+    Private Sub BackgroundWorker1_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
 
         ' The value must stay inside the bar's Minimum..Maximum range (0 to 100 by default), or
         ' the assignment throws.

@@ -31,7 +31,7 @@ Public Class AccountTests
                 Handle(form, "btnsendtestmail_Click")
                 Assert.Equal("Email was send successfully.", Boxes.Last())
                 Pump(2000)
-                Handle(form, "Button1_Click")
+                Handle(form, "btntestImap_Click")
                 Assert.Equal("IMAP-Test Successful!", Boxes.Last())
                 form.btnCheckIMAPObjects.PerformClick()
                 Pump(500)

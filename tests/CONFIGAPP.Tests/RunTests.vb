@@ -51,7 +51,7 @@ Public Class RunTests
             Using form = Open()
                 SelectRow(form.TBEMLP_POLL_PROFILESBindingSource, profile)
                 FileToOpen = eml
-                Handle(form, "ToolStripButton28_Click")
+                Handle(form, "tsbtnRunLocalMail_Click")
                 Assert.True(WaitFor(Function() Boxes.Count > 0, 60))
                 Assert.Equal({"Manual Run completed!"}, Boxes)
                 Assert.Equal(1, Sql("SELECT * FROM TBEMLP_HISTORY WHERE EMAIL_SUBJECT = @p0", subject).Rows.Count)
@@ -69,7 +69,7 @@ Public Class RunTests
         Using form = Open()
             form.ToolStripEmailAccountID.Text = "Choose Email-Config"
             Handle(form, "tsbtnRunProfiles_Click")
-            Handle(form, "ToolStripButton28_Click")
+            Handle(form, "tsbtnRunLocalMail_Click")
             Assert.Equal({"Choose an email-Profile before running processes!", "Choose an email-Profile before running processes!"}, Boxes)
             Assert.False(form.BackgroundWorker1.IsBusy)
         End Using
