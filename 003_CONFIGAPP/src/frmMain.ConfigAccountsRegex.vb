@@ -327,17 +327,17 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnCheckIMAPObjects_Click(sender As Object, e As EventArgs)
-        Dim useconds As New List(Of Long)
+        Dim unseenIds As List(Of Long)
 
-        useconds = _limilab.IMAPGetUnseenMessageIDs()
+        unseenIds = _limilab.IMAPGetUnseenMessageIDs()
 
         ' Nothing means the call failed; a list, even an empty one, is counted.
-        If IsNothing(useconds) Then
+        If IsNothing(unseenIds) Then
             MsgBox("Something went wrong! - Check Your log.", MsgBoxStyle.Critical)
         Else
 
             _limilab.CloseImap()
-            MsgBox(String.Format("IMAP-Folder contained [{0}] unseen Objects!", useconds.Count), MsgBoxStyle.Information)
+            MsgBox(String.Format("IMAP-Folder contained [{0}] unseen Objects!", unseenIds.Count), MsgBoxStyle.Information)
 
         End If
     End Sub

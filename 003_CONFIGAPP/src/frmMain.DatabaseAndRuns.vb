@@ -298,12 +298,12 @@ Partial Public Class frmMain
                     Dim DecrStr As String = Encrstring
                     Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + DecrStr + ";"
                 End If
-                Dim Suc As New SqlConnectionStringBuilder
-                Suc.ConnectionString = MyConnectionString
+                Dim Sb As New SqlConnectionStringBuilder
+                Sb.ConnectionString = MyConnectionString
                 Dim ClearString As String = MainConnection.ConnectionString
                 'Replace Password with XXXXX
                 If Not chkbxUserAut.Checked Then
-                    ClearString = ClearString.Replace(Suc.Password, "XXXXX")
+                    ClearString = ClearString.Replace(Sb.Password, "XXXXX")
                 End If
 
             End If
@@ -415,11 +415,11 @@ Partial Public Class frmMain
             ' If the dialog is cancelled, _Worklist and _RunwithLocalemail keep their previous
             ' values.
             If openFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                Dim foo As New List(Of String)
+                Dim files As New List(Of String)
                 For Each filename As String In openFileDialog1.FileNames
-                    foo.Add(filename)
+                    files.Add(filename)
                 Next
-                _Worklist = foo
+                _Worklist = files
                 _RunwithLocalemail = True
 
                 ' Um UI-Verschlechterung zu vermeiden, sollte die Schaltfläche zur Durchführung der Arbeiten 
