@@ -93,7 +93,7 @@ Partial Public Class frmMain
             Case 4
                 Try
                     Dim stb As String = "SELECT * FROM TBDD_FUNCTION_REGEX WHERE UPPER(FUNCTION_NAME) IN (UPPER('EMAIL_PROFILER - RemoveHTMLText'),UPPER('EMAIL_PROFILER - RemoveHTMLText1'))"
-                    Dim dt As DataTable = DirectCast(_database.Return_Datatable(stb), DataTable)
+                    Dim dt As DataTable = _database.Return_Datatable(stb)
                     ' Sorted by name, RemoveHTMLText fills Regex1 and RemoveHTMLText1 fills Regex2. With
                     ' fewer than two matching rows, the second row throws and the Catch below reports it.
                     dt.DefaultView.Sort = "FUNCTION_NAME"
@@ -294,7 +294,7 @@ Partial Public Class frmMain
         ' The test reads the saved account row by GUID, not the form fields, so unsaved edits are
         ' not tested.
         Dim stb As String = String.Format("SELECT * FROM TBDD_EMAIL_ACCOUNT WHERE GUID = {0}", emailId)
-        Dim dt As DataTable = DirectCast(_database.Return_Datatable(stb), DataTable)
+        Dim dt As DataTable = _database.Return_Datatable(stb)
 
         If Not IsNothing(dt) Then
             ' Runs only when exactly one account row matches; otherwise nothing happens and
