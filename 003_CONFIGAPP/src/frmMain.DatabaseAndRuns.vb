@@ -295,8 +295,7 @@ Partial Public Class frmMain
 
                 If Not chkbxUserAut.Checked Then
                     Dim Encrstring As String = _Encryption.EncryptData(txtPasswort.Text)
-                    Dim DecrStr As String = Encrstring
-                    Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + DecrStr + ";"
+                    Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + Encrstring + ";"
                 End If
                 Dim Sb As New SqlConnectionStringBuilder
                 Sb.ConnectionString = MyConnectionString
