@@ -295,15 +295,14 @@ Partial Public Class frmMain
 
                 If Not chkbxUserAut.Checked Then
                     Dim Encrstring As String = _Encryption.EncryptData(txtPasswort.Text)
-                    Dim DecrStr As String = Encrstring
-                    Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + DecrStr + ";"
+                    Connection = "Server=" + txtServer.Text + ";Database=" + cmbDatenbank.Text + ";User Id=" + txtUser.Text + ";Password=" + Encrstring + ";"
                 End If
-                Dim Suc As New SqlConnectionStringBuilder
-                Suc.ConnectionString = MyConnectionString
+                Dim Sb As New SqlConnectionStringBuilder
+                Sb.ConnectionString = MyConnectionString
                 Dim ClearString As String = MainConnection.ConnectionString
                 'Replace Password with XXXXX
                 If Not chkbxUserAut.Checked Then
-                    ClearString = ClearString.Replace(Suc.Password, "XXXXX")
+                    ClearString = ClearString.Replace(Sb.Password, "XXXXX")
                 End If
 
             End If
@@ -399,7 +398,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub ToolStripButton28_Click(sender As Object, e As EventArgs) Handles tsbtnRunLocalMail.Click
+    Private Sub tsbtnRunLocalMail_Click(sender As Object, e As EventArgs) Handles tsbtnRunLocalMail.Click
         If Not IsNumeric(ToolStripEmailAccountID.Text) Then
             MsgBox("Choose an email-Profile before running processes!", MsgBoxStyle.Exclamation)
             Exit Sub
@@ -415,11 +414,11 @@ Partial Public Class frmMain
             ' If the dialog is cancelled, _Worklist and _RunwithLocalemail keep their previous
             ' values.
             If openFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                Dim foo As New List(Of String)
+                Dim files As New List(Of String)
                 For Each filename As String In openFileDialog1.FileNames
-                    foo.Add(filename)
+                    files.Add(filename)
                 Next
-                _Worklist = foo
+                _Worklist = files
                 _RunwithLocalemail = True
 
                 ' Um UI-Verschlechterung zu vermeiden, sollte die Schaltfläche zur Durchführung der Arbeiten 
@@ -434,7 +433,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub mWorker_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
+    Private Sub BackgroundWorker1_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
 
         ' The value must stay inside the bar's Minimum..Maximum range (0 to 100 by default), or
         ' the assignment throws.
